@@ -145,7 +145,7 @@ Partial Public Class frmXMLRead
         i = 0
         For Each xm In xr.ChildNodes
             ' Read in the value of state
-            s(i) = xm.Attributes.Item("Name").Value
+            s(i) = xm.Attributes("Name").Value
 
             i = i + 1
         Next
@@ -165,7 +165,7 @@ Partial Public Class frmXMLRead
         ReDim s(xr.ChildNodes(i).ChildNodes.Count - 1)
         j = 0
         For Each xm In xr.ChildNodes(i).ChildNodes
-            s(j) = xm.Attributes.Item("Name").Value
+            s(j) = xm.Attributes("Name").Value
             j = j + 1
         Next
 
@@ -177,6 +177,11 @@ Partial Public Class frmXMLRead
         Dim xr As XmlElement
         Dim xm As XmlNode
 
+        ' Clearing the town list raises this with no town selected: then there is nothing to show.
+        If lbxStates.SelectedIndex < 0 OrElse lbxTowns.SelectedIndex < 0 Then
+            Exit Sub
+        End If
+
         ' Get the document root node
         xr = xd.DocumentElement
 
@@ -184,8 +189,8 @@ Partial Public Class frmXMLRead
         xm = xr.ChildNodes(lbxStates.SelectedIndex).ChildNodes(lbxTowns.SelectedIndex)
 
         ' Populate the textfields
-        txtLat.Text = xm.Attributes.Item("Lat").Value
-        txtLng.Text = xm.Attributes.Item("Lng").Value
+        txtLat.Text = xm.Attributes("Lat").Value
+        txtLng.Text = xm.Attributes("Lng").Value
 
     End Sub
 

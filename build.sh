@@ -1,0 +1,7 @@
+#!/usr/bin/env bash
+# Builds every part: the native stand-ins in stubs/ with gcc, then the solution with the dotnet SDK.
+set -e
+cd "$(dirname "$0")"
+mkdir -p stubs/lib
+gcc -shared -fPIC -O2 -o stubs/lib/libcoredll.so stubs/coredll/coredll.c
+dotnet build FrontEnd.slnx -nologo -v q "$@"
