@@ -4,4 +4,5 @@ set -e
 cd "$(dirname "$0")"
 mkdir -p stubs/lib
 gcc -shared -fPIC -O2 -o stubs/lib/libcoredll.so stubs/coredll/coredll.c
+gcc -shared -fPIC -O2 -o stubs/lib/libgdi32.so stubs/gdi32/gdi32.c -ldl
 dotnet build FrontEnd.slnx -nologo -v q "$@"
