@@ -40,6 +40,18 @@ namespace ChartDemoCS
     public OfficeCodeBehind()
     {
     }
+
+    public void _Startup(object application, object workbook)
+    {
+      this.thisApplication = application as Microsoft.Office.Interop.Excel.Application;
+      this.thisWorkbook = workbook as Microsoft.Office.Interop.Excel.Workbook;
+
+      openEvent = new Microsoft.Office.Interop.Excel.WorkbookEvents_OpenEventHandler(ThisWorkbook_Open);
+      thisWorkbook.Open += openEvent;
+
+      beforeCloseEvent = new Microsoft.Office.Interop.Excel.WorkbookEvents_BeforeCloseEventHandler(ThisWorkbook_BeforeClose);
+      thisWorkbook.BeforeClose += beforeCloseEvent;
+    }
     
     public void _Shutdown()
     {
@@ -79,6 +91,13 @@ namespace ChartDemoCS
 
     #region Event Methods
     #region Workbook Methods
+
+    protected void ThisWorkbook_Open()
+    {
+      // retrieve the command button
+      button = (CommandButton)FindControl("cmdChart");
+      button.Click += new CommandButtonEvents_ClickEventHandler(button_Click);
+    }
 
     protected void ThisWorkbook_BeforeClose(ref bool Cancel)
     {
