@@ -94,16 +94,16 @@ Public Class Compass
     Public Sub UpdateDir()
         Try
             m_Dir = "--"
-            ' Each 45-degree band gets one label, e.g. bearing 30 gives NE; anything outside 0 to
-            ' 360 keeps --.
-            If Bearing >= 0 And Bearing <= 45 Then m_Dir = "NE"
-            If Bearing > 45 And Bearing <= 90 Then m_Dir = "E"
-            If Bearing > 90 And Bearing <= 135 Then m_Dir = "SE"
-            If Bearing > 135 And Bearing <= 180 Then m_Dir = "S"
-            If Bearing > 180 And Bearing <= 225 Then m_Dir = "SW"
-            If Bearing > 225 And Bearing <= 270 Then m_Dir = "W"
-            If Bearing > 270 And Bearing <= 315 Then m_Dir = "NW"
-            If Bearing > 315 And Bearing <= 360 Then m_Dir = "N"
+            ' Each 45-degree band is centred on its direction, e.g. bearing 30 gives NE and 350
+            ' gives N; anything outside 0 to 360 keeps --.
+            If (Bearing >= 0 And Bearing <= 22) Or (Bearing > 337 And Bearing <= 360) Then m_Dir = "N"
+            If Bearing > 22 And Bearing <= 67 Then m_Dir = "NE"
+            If Bearing > 67 And Bearing <= 112 Then m_Dir = "E"
+            If Bearing > 112 And Bearing <= 157 Then m_Dir = "SE"
+            If Bearing > 157 And Bearing <= 202 Then m_Dir = "S"
+            If Bearing > 202 And Bearing <= 247 Then m_Dir = "SW"
+            If Bearing > 247 And Bearing <= 292 Then m_Dir = "W"
+            If Bearing > 292 And Bearing <= 337 Then m_Dir = "NW"
         Catch ex As Exception
             m_Dir = "--"
         End Try

@@ -345,6 +345,8 @@ Public Class GPS
             Dim gpsThread As System.Threading.Thread
             ' Each call starts its own thread running GPSProcess.
             gpsThread = New System.Threading.Thread(AddressOf GPSProcess)
+            ' A background thread, so closing the windows ends the program even while it reads.
+            gpsThread.IsBackground = True
             gpsThread.Start()
             Return True
         Else
@@ -628,9 +630,8 @@ Public Class GPS
             m_Lat = StrToDeg(strBuffer(2))
             m_Long = -StrToDeg((strBuffer(4)))
 
-            ' Field 9 is divided by 39.36 and multiplied by 12: 100 becomes about 30.49, which
-            ' Altitude reports as 30.
-            m_Alt = (CDbl(strBuffer(9)) / 39.36 * 12)
+            ' Field 9 is metres; times 39.36 inches per metre over 12 gives feet: 100 becomes 328.
+            m_Alt = (CDbl(strBuffer(9)) * 39.36 / 12)
 
 
         Catch ex As Exception

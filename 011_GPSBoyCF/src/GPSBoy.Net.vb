@@ -222,7 +222,13 @@ Public Class GPSBoyCF
                 ' sets for port 0, this replays much faster than live input.
                 If myGPS.Emulate Then
                     For i = 1 To 5
-                        myGPS.Input = fEmulate.ReadLine() & vbCrLf
+                        Dim line As String = fEmulate.ReadLine()
+                        ' The end of the replay file stops the GPS, as Stop would.
+                        If line Is Nothing Then
+                            StopGPS()
+                            Exit For
+                        End If
+                        myGPS.Input = line & vbCrLf
                     Next
                 End If
 
@@ -270,9 +276,9 @@ Public Class GPSBoyCF
         End Try
     End Sub
     ''' <summary>
-    ''' Places a single pixel on a 100x100 sky plot centred at (50,50), with the distance from the
-    ''' centre equal to the elevation value. Adding 270 makes azimuth 0 point up and 90 point right.
-    ''' For example, azimuth 90 and elevation 30 give angle 0, so the pixel lands at (80,50). A
+    ''' Places a single pixel on a 100x100 sky plot centred at (50,50): the zenith at the centre, the
+    ''' horizon on the edge. Adding 270 makes azimuth 0 point up and 90 point right. For example,
+    ''' azimuth 90 and elevation 36 give angle 0 and radius 30, so the pixel lands at (80,50). A
     ''' point outside the bitmap makes SetPixel throw, and the Catch leaves bm unchanged.
     ''' </summary>
     Function PlotSat(ByVal satname As Short, ByVal elevation As Short, ByVal azimuth As Short, Optional ByRef bm As Bitmap = Nothing) As Bitmap
@@ -287,8 +293,8 @@ Public Class GPSBoyCF
             ' directory.
             If IsNothing(bm) Then bm = New Bitmap("TarWeb.bmp")
             azimuth = (azimuth + 270) Mod 360
-            x = elevation * Math.Cos(CDeg(azimuth))
-            y = elevation * Math.Sin(CDeg(azimuth))
+            x = (90 - elevation) * (RADIUS / 2) / 90 * Math.Cos(CDeg(azimuth))
+            y = (90 - elevation) * (RADIUS / 2) / 90 * Math.Sin(CDeg(azimuth))
             bm.SetPixel(ORIGINX + x, ORIGINY + y, c)
         Catch ex As Exception
 
@@ -413,16 +419,16 @@ Stream: dlgSaveOutput.InitialDirectory = AppPath
         End Try
     End Sub
     ''' <summary>
-    ''' The timer starts first if StartGPS reports success. The replay and log files are then
-    ''' requested, and a failure opening either one closes the GPS and stops the timer again.
+    ''' The replay and log files are requested first; the timer starts once both are open and
+    ''' StartGPS reports success. A failure opening either file closes the GPS.
     ''' </summary>
     Private Sub Go()
-        If myGPS.StartGPS Then
-            Timer1.Enabled = True
-        End If
         Try
             If myGPS.Emulate Then fEmulate = New System.IO.StreamReader(GetEmulationFile())
             If myGPS.Logging Then fLogData = New System.IO.StreamWriter(GetOutputFile())
+            If myGPS.StartGPS Then
+                Timer1.Enabled = True
+            End If
         Catch ex As Exception
             myGPS.CloseGPS()
             Timer1.Enabled = False
@@ -455,6 +461,10 @@ Stream: dlgSaveOutput.InitialDirectory = AppPath
 
     Private Sub mnuFileStop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileStop.Click
         Call StopGPS()
+    End Sub
+
+    Private Sub MenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
+        Me.Close()
     End Sub
 
     Private Sub mnuFileGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileGo.Click

@@ -120,7 +120,7 @@ Public Class GPSInit
 
         'Create an array of size root.ChildNodes.Count
         Dim stateNode As XmlNode
-        Dim st(root.ChildNodes.Count) As String
+        Dim st(root.ChildNodes.Count - 1) As String
 
         'Now Repeat the operation for ever child until done
         i = 0
@@ -141,7 +141,7 @@ Public Class GPSInit
 
         'Create an array of size root.ChildNodes(i).ChildNodes.Count
         Dim townNode As XmlNode
-        Dim st(root.ChildNodes(i).ChildNodes.Count) As String
+        Dim st(root.ChildNodes(i).ChildNodes.Count - 1) As String
 
         'Now Repeat the operation for ever child until done
         j = 0

@@ -174,7 +174,11 @@ Public Class Map
 
             ' The bitmap is replaced only if the stream decodes. Any failure is swallowed by the
             ' empty Catch and leaves the previous map in place.
-            m_bmp = New Bitmap(stream)
+            ' A copy, since SetPixel cannot draw on the GIF's indexed pixels; the new map is centred
+            ' on the position asked for.
+            m_bmp = New Bitmap(New Bitmap(stream))
+            m_lat = lat
+            m_lng = lng
         Catch ex As Exception
         Finally
         End Try
@@ -240,7 +244,7 @@ Public Class Map
     ''' fixed here and must match that image.
     ''' </summary>
     Public Sub New()
-        m_bmp = New Bitmap(GPSBoyCF.AppPath & "disney.gif")
+        m_bmp = New Bitmap(New Bitmap(GPSBoyCF.AppPath & "disney.gif"))
 
         m_lat = 28.382
         m_lng = -81.509
