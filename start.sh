@@ -25,7 +25,7 @@ case "$1" in
 004) place "$root/004_XMLCF/src/latlong.xml" "/Program Files/XML-CF"; cd "$(out 004_XMLCF/src)"; mono XMLCF.exe ;;
 005) cd "$(out 005_GDIPlusWritingtoMemory/src)"; mono GDIPlusWritingtoMemory.exe ;;
 006) maps; cd "$(out 006_ConnectCF/src)"; mono ConnectCF.exe ;;
-007) port COM1 "sed -u s/^/reply:\ /"; cd "$(out 007_CommCF/src)"; mono CommCF.exe ;;
+007) port COM1 "sed -u s/^/reply-/"; cd "$(out 007_CommCF/src)"; mono CommCF.exe ;;
 009) sqlce "/program files/CF/Inventory"; cd "$(out 009_Inventory/src)"; mono Inventory.exe ;;
 010) cd "$(out 010_CChecker/src)"; mono CChecker.exe ;;
 011) maps; for n in 1 2 3 4 5; do receiver COM$n; done

@@ -26,8 +26,9 @@ Public Class frmGraphics1
     Dim ImageFortext As Bitmap
 
     Private Sub cmdCreateText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCreateText.Click
-        ' Every click replaces the bitmap with a new one, so earlier text is dropped.
-        ImageFortext = New Bitmap(773, 1060, System.Drawing.Imaging.PixelFormat.Format1bppIndexed)
+        ' Every click replaces the bitmap with a new one, so earlier text is dropped. Graphics can
+        ' draw only on a bitmap whose pixels are not indexed.
+        ImageFortext = New Bitmap(773, 1060, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
         Dim grfxBitmap As Graphics = Graphics.FromImage(ImageFortext)
         MySize = grfxBitmap.MeasureString(txtGraphicText.Text, drawFont)
         ' Option Strict Off rounds the Single size to Integer here, e.g. 150.6 by 25.2 gives 151

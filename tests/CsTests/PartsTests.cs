@@ -1,0 +1,126 @@
+/*
+ * One job each of 010_CChecker, 016_MessagingSample and 017_PPCReadCommPort, through the parts'
+ * own classes; the forms' private members are reached by name.
+ */
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using NUnit.Framework;
+
+namespace CsTests
+{
+	[TestFixture]
+	public class PartsTests
+	{
+		static object Member(object target, string name)
+		{
+			return target.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).GetValue(target);
+		}
+
+		static string Root()
+		{
+			var dir = TestContext.CurrentContext.TestDirectory;
+			while (!File.Exists(Path.Combine(dir, "FrontEnd.slnx")))
+				dir = Path.GetDirectoryName(dir);
+			return dir;
+		}
+
+		static void Pump(Func<bool> done, int milliseconds)
+		{
+			var until = DateTime.Now.AddMilliseconds(milliseconds);
+			while (!done() && DateTime.Now < until)
+			{
+				Application.DoEvents();
+				Thread.Sleep(10);
+			}
+		}
+
+		[Test]
+		public void CheckerPrintsParametersResultAndException()
+		{
+			var output = new StringWriter();
+			Console.SetOut(output);
+			Console.SetIn(new StringReader("\n"));
+			try
+			{
+				Assert.AreEqual(0, CChecker.CCC.Main(new string[0]));
+			}
+			finally
+			{
+				Console.SetOut(new StreamWriter(Console.OpenStandardOutput()) { AutoFlush = true });
+			}
+			Assert.AreEqual("param1 value 3:\r\nparam2 value 5:\r\nreturn value 0:\r\n" +
+				"int32 CChecker.CCC::Test( int32, int32 ) has returned 0\r\nException!\nPress Enter to exit...\n", output.ToString());
+		}
+
+		[Test]
+		public void MessagingFormComputesEachOperation()
+		{
+			var form = new MessagingSample.Form1();
+			form.Show();
+			((TextBox)Member(form, "txtX")).Text = "6";
+			((TextBox)Member(form, "txtY")).Text = "3";
+			string[] expected = { "9", "3", "18", "2" };
+			int i = 0;
+			foreach (Control control in form.Controls)
+				if (control is Button)
+				{
+					form.ResultBox.Text = "";
+					((Button)control).PerformClick();
+					Pump(() => form.ResultBox.Text != "", 3000);
+					Assert.AreEqual(expected[i++], form.ResultBox.Text, control.Text);
+				}
+			((TextBox)Member(form, "txtY")).Text = "0";
+			((TextBox)Member(form, "txtX")).Text = "1";
+			var divide = (Button)form.Controls[6];
+			divide.PerformClick();
+			Pump(() => form.ResultBox.Text != "2", 3000);
+			Assert.AreEqual(double.PositiveInfinity.ToString(), form.ResultBox.Text);
+			// Not a number: the receiver's failure leaves the result empty and the form running.
+			form.ResultBox.Text = "";
+			((TextBox)Member(form, "txtX")).Text = "six";
+			divide.PerformClick();
+			Pump(() => false, 1000);
+			Assert.AreEqual("", form.ResultBox.Text);
+			Assert.IsTrue(form.Visible);
+			form.Close();
+		}
+
+		[Test]
+		public void ReadCommPortShowsNmeaFromTheReceiver()
+		{
+			string link = Path.Combine(Path.GetTempPath(), "test-COM5-" + Process.GetCurrentProcess().Id);
+			string receiver = Path.Combine(Root(), "stubs/GpsReceiver/bin/Debug/net48");
+			Environment.SetEnvironmentVariable("COREDLL_COM5", link);
+			var socat = Process.Start(new ProcessStartInfo("socat", "pty,link=" + link + ",raw,echo=0 \"exec:mono " + receiver + "/GpsReceiver.exe " + receiver + "/track.txt\"") { UseShellExecute = false });
+			try
+			{
+				Pump(() => File.Exists(link), 5000);
+				var form = new PPCReadCommPort.Form1();
+				form.Show();
+				var label = (Label)Member(form, "label1");
+				((Button)Member(form, "btnOpenFile")).PerformClick();
+				StringAssert.StartsWith("opened COM5:", label.Text);
+				((TextBox)Member(form, "textBox2")).Text = "4800";
+				((Button)Member(form, "btnConfigure")).PerformClick();
+				StringAssert.EndsWith(" baud, setting to: 4800 baud.", label.Text);
+				// The read loop runs until Close Port; a timer presses it once NMEA text shows.
+				string seen = "";
+				var timer = new System.Windows.Forms.Timer { Interval = 50 };
+				timer.Tick += (s, e) => { if (label.Text.Contains("$GP") || label.Text.Contains(",")) { seen = label.Text; timer.Stop(); ((Button)Member(form, "btnCloseFile")).PerformClick(); } };
+				timer.Start();
+				((Button)Member(form, "btnReadFile")).PerformClick();
+				Assert.That(seen, Does.Contain(","));
+				Assert.AreEqual("Closed COM5: Successfully", label.Text);
+				form.Close();
+			}
+			finally
+			{
+				socat.Kill();
+			}
+		}
+	}
+}

@@ -1,0 +1,102 @@
+Imports System.IO
+Imports GPSBoy_CF
+
+''' <summary>
+''' 011_GPSBoyCF: NMEA from a replay file and from the receiver stand-in on a port, and the display
+''' pieces that rest on it.
+''' </summary>
+<TestFixture>
+Public Class GpsTests
+
+    <OneTimeSetUp>
+    Public Sub WorkInTheProgramFolder()
+        Environment.CurrentDirectory = Output("011_GPSBoyCF/src")
+    End Sub
+
+    Private Shared Sub WaitFor(ByVal gps As GPS, ByVal seconds As Integer)
+        Dim until As Date = Now.AddSeconds(seconds)
+        While gps.Status <> "SATS OK" AndAlso Now < until
+            Threading.Thread.Sleep(100)
+        End While
+    End Sub
+
+    <Test>
+    Public Sub ReplayedSentencesGivePositionSpeedAltitudeAndSatellites()
+        Dim gps As New GPS
+        gps.Emulate = True
+        Assert.IsTrue(gps.StartGPS())
+        For Each line As String In File.ReadAllLines("disney.gps").Take(5)
+            gps.Input = line & vbCrLf
+        Next
+        WaitFor(gps, 3)
+        gps.CloseGPS()
+        Assert.AreEqual("SATS OK", gps.Status)
+        Assert.AreEqual(28.382, gps.Lat, 0.001)
+        Assert.AreEqual(-81.505, gps.Lng, 0.001)
+        Assert.AreEqual(17.1 * 1.151, gps.Speed, 0.01)
+        Assert.AreEqual(359, gps.Bearing)
+        ' 30.0 m over the geoid is 98 feet.
+        Assert.AreEqual(98, gps.Altitude)
+        Assert.AreEqual(New Integer() {1, 3, 5, 7, 9, 11, 13, 15, 17, 19, 21, 23}, gps.Sats.Take(12).ToArray())
+    End Sub
+
+    <Test>
+    Public Sub ReceiverOnAPortGivesAFix()
+        Dim receiver As Process = GpsReceiver("COM3")
+        Try
+            Dim gps As New GPS
+            gps.Port = 3
+            Assert.IsTrue(gps.StartGPS())
+            WaitFor(gps, 8)
+            gps.CloseGPS()
+            Assert.AreEqual("SATS OK", gps.Status)
+            Assert.AreEqual(28.382, gps.Lat, 0.005)
+            Assert.AreEqual(-81.509, gps.Lng, 0.005)
+        Finally
+            Kill(receiver)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub CompassNamesTheBandAroundEachDirection()
+        Dim compass As New Compass
+        Dim expected As New Dictionary(Of Integer, String) From {{10, "N"}, {350, "N"}, {30, "NE"}, {100, "E"}, {180, "S"}, {260, "W"}, {400, "--"}}
+        For Each pair In expected
+            compass.Bearing = pair.Key
+            Assert.AreEqual(pair.Value, compass.Dir, "bearing " & pair.Key)
+        Next
+    End Sub
+
+    <Test>
+    Public Sub SkyPlotPutsTheZenithAtTheCentre()
+        Dim form As New GPSBoyCF
+        Dim plot As New Bitmap(100, 100)
+        form.PlotSat(1, 90, 0, plot)
+        form.PlotSat(2, 18, 90, plot)
+        Assert.AreEqual(Color.Red.ToArgb(), plot.GetPixel(50, 50).ToArgb())
+        Assert.AreEqual(Color.DarkGreen.ToArgb(), plot.GetPixel(90, 50).ToArgb())
+    End Sub
+
+    <Test>
+    Public Sub OptionsListEveryStateAndSetAPosition()
+        File.Copy(Path.Combine(Root(), "004_XMLCF/src/latlong.xml"), "latlong.xml", True)
+        Dim options As New GPSInit
+        options.Show()
+        Dim states As ListBox = Member(options, "lbxStates")
+        Assert.AreEqual(2, states.Items.Count)
+        states.SelectedIndex = 0
+        CType(Member(options, "lbxTowns"), ListBox).SelectedIndex = 1
+        Assert.AreEqual(28.382, options.Coords.Lat)
+        Assert.AreEqual(-81.509, options.Coords.Lng)
+        options.Close()
+    End Sub
+
+    <Test>
+    Public Sub SavedMapTakesRedPoints()
+        Dim map As New Map
+        Assert.IsTrue(map.Plot(28.392, -81.499))
+        Assert.AreEqual(Color.Red.ToArgb(), CType(map.Bitmap, Bitmap).GetPixel(225, 75).ToArgb())
+        Assert.IsFalse(map.Plot(28.5, -81.509))
+    End Sub
+
+End Class

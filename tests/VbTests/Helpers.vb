@@ -1,0 +1,66 @@
+Imports System.IO
+Imports System.Reflection
+
+''' <summary>
+''' What the tests share: the forms' Friend and Private members by name, the repository's folders,
+''' a message pump, and the serial-port and map stand-ins started as the README starts them.
+''' </summary>
+Module Helpers
+
+    Function Member(ByVal target As Object, ByVal name As String) As Object
+        Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Dim p As PropertyInfo = target.GetType().GetProperty(name, flags)
+        If p IsNot Nothing Then Return p.GetValue(target, Nothing)
+        Return target.GetType().GetField(name, flags).GetValue(target)
+    End Function
+
+    Function Invoke(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
+    End Function
+
+    Function Root() As String
+        Dim dir As String = TestContext.CurrentContext.TestDirectory
+        While Not File.Exists(Path.Combine(dir, "FrontEnd.slnx"))
+            dir = Path.GetDirectoryName(dir)
+        End While
+        Return dir
+    End Function
+
+    Function Output(ByVal project As String) As String
+        Return Path.Combine(Root(), project, "bin", "Debug", "net48")
+    End Function
+
+    Sub Pump(ByVal milliseconds As Integer)
+        Dim until As Date = Now.AddMilliseconds(milliseconds)
+        While Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' A pty for serial port com (COM1: ...), its other end running command, as start.sh makes it.
+    ''' </summary>
+    Function SerialPort(ByVal com As String, ByVal command As String) As Process
+        Dim link As String = Path.Combine(Path.GetTempPath(), "test-" & com & "-" & Process.GetCurrentProcess().Id)
+        Environment.SetEnvironmentVariable("COREDLL_" & com, link)
+        Dim socat As Process = Process.Start(New ProcessStartInfo("socat", "pty,link=" & link & ",raw,echo=0 exec:""" & command & """") With {.UseShellExecute = False})
+        Dim waited As Integer = 0
+        While Not File.Exists(link) AndAlso waited < 5000
+            Threading.Thread.Sleep(50)
+            waited += 50
+        End While
+        Return socat
+    End Function
+
+    Function GpsReceiver(ByVal com As String) As Process
+        Dim dir As String = Output("stubs/GpsReceiver")
+        Return SerialPort(com, "mono " & dir & "/GpsReceiver.exe " & dir & "/track.txt")
+    End Function
+
+    Sub Kill(ByVal p As Process)
+        If Not p.HasExited Then p.Kill()
+        p.WaitForExit()
+    End Sub
+
+End Module

@@ -1,0 +1,122 @@
+Imports System.IO
+
+''' <summary>
+''' One job each of 002_ThreadsCF, 005_GDIPlusWritingtoMemory, 007_CommCF, 012_MoreGDI and
+''' 018_GetMap, through the parts' own classes.
+''' </summary>
+<TestFixture>
+Public Class PartsTests
+
+    <Test>
+    Public Sub WorkerCountsUntilQuit()
+        Dim worker As New Threads_CF.Thredd
+        worker.Go()
+        Threading.Thread.Sleep(2500)
+        worker.Quit()
+        Assert.That(worker.Val, Iz.InRange(2, 4))
+        Threading.Thread.Sleep(1200)
+        Dim stopped As Integer = worker.Val
+        Threading.Thread.Sleep(1200)
+        Assert.AreEqual(stopped, worker.Val)
+    End Sub
+
+    <Test>
+    Public Sub MemoryGraphicHoldsTheTypedText()
+        Dim form As New GDIPlusWritingtoMemory.frmGraphics1
+        form.Show()
+        CType(Member(form, "cmdCreateText"), Button).PerformClick()
+        Dim text As Bitmap = Member(form, "ImageFortext")
+        Dim black As Integer = 0, white As Integer = 0
+        For x As Integer = 0 To 150
+            For y As Integer = 0 To 24
+                If text.GetPixel(x, y).ToArgb() = Color.Black.ToArgb() Then black += 1
+                If text.GetPixel(x, y).ToArgb() = Color.White.ToArgb() Then white += 1
+            Next
+        Next
+        Assert.That(black, Iz.GreaterThan(50))
+        Assert.That(white, Iz.GreaterThan(1000))
+        CType(Member(form, "cmdShowText2"), Button).PerformClick()
+        Assert.AreSame(text, CType(Member(form, "picMyText2"), PictureBox).Image)
+        form.Close()
+    End Sub
+
+    <Test>
+    Public Sub CommPortSendsALineAndReadsTheReply()
+        Dim partner As Process = SerialPort("COM2", "sed -u s/^/reply-/")
+        Try
+            Dim com As New Comm_CF.MSCommSDE
+            com.PortID = 2
+            Assert.That(com.OpenPort(), Iz.GreaterThan(0))
+            com.Speed = Comm_CF.MSCommSDE.BaudValues.BPS96
+            com.Output = "hello" & vbCrLf
+            Assert.AreEqual(7, com.BytesSent)
+            Threading.Thread.Sleep(500)
+            Assert.That(com.Input, Does.StartWith("reply-hello" & vbCrLf))
+            com.ClosePort()
+            Assert.IsFalse(com.IsOpen)
+        Finally
+            Kill(partner)
+        End Try
+        Dim missing As New Comm_CF.MSCommSDE
+        missing.PortID = 9
+        Assert.AreEqual(-1, missing.OpenPort())
+    End Sub
+
+    <Test>
+    Public Sub ApiHoleIsFilledAndOutlinedOnTheDeviceContext()
+        Dim hole As Object = Activator.CreateInstance(Type.GetType("MoreGDI.Holes+GraphicHoleAPI, MoreGDI"), 50, 16)
+        hole.pCenter = New Point(100, 100)
+        Dim canvas As New Bitmap(200, 200)
+        Using g As Graphics = Graphics.FromImage(canvas)
+            g.Clear(Color.White)
+            Dim hdc As IntPtr = g.GetHdc()
+            hole.Draw(hdc)
+            g.ReleaseHdc(hdc)
+        End Using
+        Assert.AreEqual(Color.Black.ToArgb(), canvas.GetPixel(100, 100).ToArgb())
+        Dim red As Integer = 0
+        For x As Integer = 0 To 199
+            If canvas.GetPixel(x, 100).R > 200 AndAlso canvas.GetPixel(x, 100).G < 60 Then red += 1
+        Next
+        Assert.That(red, Iz.GreaterThanOrEqualTo(2))
+    End Sub
+
+    <Test>
+    Public Sub GetMapFetchesADifferentMapForEachPosition()
+        Dim service As Process = Process.Start(New ProcessStartInfo("mono", Output("stubs/MapService") & "/MapService.exe 8129") With {.UseShellExecute = False})
+        Try
+            Threading.Thread.Sleep(1500)
+            Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:8129")
+            Environment.CurrentDirectory = Output("018_GetMap/src")
+            ' The stored map's device path is a file name in the working folder, as start.sh places it.
+            Process.Start("cp", Path.Combine(Root(), "018_GetMap/src/Hampton01.bmp") & " ""\windows\Hampton01.bmp""").WaitForExit()
+            Dim form As New GetMap.GetMap
+            form.Show()
+            Dim picture As PictureBox = Member(form, "picMap")
+            Dim stored As Image = picture.Image
+            Dim button As Button = Member(form, "btnGet")
+            button.PerformClick()
+            Dim first As Bitmap = picture.Image
+            CType(Member(form, "txtLat"), TextBox).Text = "28.5"
+            button.PerformClick()
+            Dim second As Bitmap = picture.Image
+            Assert.AreNotSame(stored, first)
+            Assert.AreEqual(300, first.Width)
+            Assert.AreNotEqual(Pixels(first), Pixels(second))
+            form.Close()
+        Finally
+            Kill(service)
+        End Try
+    End Sub
+
+    Private Shared Function Pixels(ByVal map As Bitmap) As String
+        Dim text As New Text.StringBuilder
+        For x As Integer = 0 To map.Width - 1 Step 3
+            For y As Integer = 0 To 20
+                text.Append(map.GetPixel(x, y).ToArgb())
+            Next
+        Next
+        Return text.ToString()
+    End Function
+
+End Class
