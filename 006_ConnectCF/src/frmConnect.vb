@@ -32,10 +32,10 @@ Partial Public Class frmConnect
 		'Show Path
 		Dim strUrl As String
 		strUrl = Assembly.GetExecutingAssembly.GetName.CodeBase
-		' This keeps the path up to and including the last backslash, so "\Program
-		' Files\App\App.exe" gives "\Program Files\App\"; if there is no backslash, -1 + 1 = 0
-		' gives an empty string.
-		strUrl = strUrl.Substring(0, strUrl.LastIndexOf("\") + 1)
+		' This keeps the path up to and including the last separator (a backslash on the device), so
+		' "\Program Files\App\App.exe" gives "\Program Files\App\"; with none, -1 + 1 = 0 gives an
+		' empty string.
+		strUrl = strUrl.Substring(0, strUrl.LastIndexOf(Path.DirectorySeparatorChar) + 1)
 		txtPath.Text = strUrl
 		' show IP addr
 		txtIPAddr.Text = "0.0.0.0"
