@@ -1,5 +1,5 @@
 /*
- * One job each of 010_CChecker, 016_MessagingSample and 017_PPCReadCommPort, through the parts'
+ * One job each of 008_ChartDemoCS, 010_CChecker, 016_MessagingSample and 017_PPCReadCommPort, through the parts'
  * own classes; the forms' private members are reached by name.
  */
 using System;
@@ -9,6 +9,7 @@ using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using NUnit.Framework;
+using Excel = Microsoft.Office.Interop.Excel;
 
 namespace CsTests
 {
@@ -35,6 +36,40 @@ namespace CsTests
 			{
 				Application.DoEvents();
 				Thread.Sleep(10);
+			}
+		}
+
+		[Test]
+		public void ChartButtonFillsTheTenProductsAndChartsThem()
+		{
+			string users = Path.Combine(Path.GetTempPath(), "test-ntlm-" + Process.GetCurrentProcess().Id);
+			File.WriteAllText(users, "FRONTEND:" + Environment.UserName + ":northwind\n");
+			Environment.SetEnvironmentVariable("NTLM_USER_FILE", users);
+			var server = Process.Start(new ProcessStartInfo("mono", Path.Combine(Root(), "stubs/SqlServer/bin/Debug/net48/SqlServer.exe")) { UseShellExecute = false });
+			try
+			{
+				Pump(() => { try { new System.Net.Sockets.TcpClient("127.0.0.1", 1433).Close(); return true; } catch (System.Net.Sockets.SocketException) { return false; } }, 5000);
+				// As Excel opens the workbook: Sheet1 holds cmdChart, the code-behind starts, Open is raised.
+				var application = new Excel.Application();
+				var workbook = application.AddWorkbook();
+				var sheet = workbook.AddWorksheet("Sheet1");
+				var button = new Microsoft.Vbe.Interop.Forms.CommandButton();
+				sheet.AddOLEObject("cmdChart", button);
+				var codeBehind = new ChartDemoCS.OfficeCodeBehind();
+				codeBehind._Startup(application, workbook);
+				workbook.RaiseOpen();
+				button.PerformClick();
+				button.PerformClick();
+				Assert.AreEqual("Cote de Blaye", sheet.Range("A5").Value);
+				Assert.AreEqual(263.5m, Convert.ToDecimal(sheet.Range("B5").Value));
+				Assert.AreEqual("Rossle Sauerkraut", sheet.Range("A14").Value);
+				var charts = (Excel.ChartObjects)sheet.ChartObjects();
+				Assert.AreEqual(1, charts.Count);
+				Assert.AreEqual("$A$5:$B$14", ((Excel.ChartObject)charts.Item(1)).Chart.SourceData.Address);
+			}
+			finally
+			{
+				server.Kill();
 			}
 		}
 

@@ -3,7 +3,7 @@ Imports System.Reflection
 
 ''' <summary>
 ''' What the tests share: the forms' Friend and Private members by name, the repository's folders,
-''' a message pump, and the serial-port and map stand-ins started as the README starts them.
+''' a message pump, and the serial-port, map and SQL Server stand-ins started as the README starts them.
 ''' </summary>
 Module Helpers
 
@@ -56,6 +56,28 @@ Module Helpers
     Function GpsReceiver(ByVal com As String) As Process
         Dim dir As String = Output("stubs/GpsReceiver")
         Return SerialPort(com, "mono " & dir & "/GpsReceiver.exe " & dir & "/track.txt")
+    End Function
+
+    ''' <summary>
+    ''' The SQL Server stand-in on 127.0.0.1:1433, reached with Integrated Security as start.sh sets it up.
+    ''' </summary>
+    Function SqlServer() As Process
+        Dim users As String = Path.Combine(Path.GetTempPath(), "test-ntlm-" & Process.GetCurrentProcess().Id)
+        File.WriteAllText(users, "FRONTEND:" & Environment.UserName & ":northwind" & vbLf)
+        Environment.SetEnvironmentVariable("NTLM_USER_FILE", users)
+        Dim server As Process = Process.Start(New ProcessStartInfo("mono", Output("stubs/SqlServer") & "/SqlServer.exe") With {.UseShellExecute = False})
+        Dim waited As Integer = 0
+        While waited < 5000
+            Try
+                Using client As New Net.Sockets.TcpClient("127.0.0.1", 1433)
+                End Using
+                Exit While
+            Catch ex As Net.Sockets.SocketException
+                Threading.Thread.Sleep(100)
+                waited += 100
+            End Try
+        End While
+        Return server
     End Function
 
     Sub Kill(ByVal p As Process)

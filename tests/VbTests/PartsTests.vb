@@ -41,6 +41,25 @@ Public Class PartsTests
     End Sub
 
     <Test>
+    Public Sub TextFromDbListsTheCustomersOfTheQuery()
+        Dim server As Process = SqlServer()
+        Try
+            Dim form As New GDIPlusWritingtoMemory.frmGraphicsStringFromDB
+            form.Show()
+            CType(Member(form, "cmdGo"), Button).PerformClick()
+            Dim names As New List(Of String)
+            For Each control As Control In form.Controls
+                If TypeOf control Is GDIPlusWritingtoMemory.ctrlCheckImages Then names.Add(CType(control, GDIPlusWritingtoMemory.ctrlCheckImages).ItemName)
+            Next
+            Assert.AreEqual(6, names.Count)
+            Assert.AreEqual("Ana Trujillo Emparedados y helados", names(0))
+            form.Close()
+        Finally
+            Kill(server)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub CommPortSendsALineAndReadsTheReply()
         Dim partner As Process = SerialPort("COM2", "sed -u s/^/reply-/")
         Try
