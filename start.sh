@@ -41,6 +41,7 @@ case "$1" in
      cd "$(out 011_GPSBoyCF/src)"; mono GPSBoyCF.exe ;;
 012) cd "$(out 012_MoreGDI/src)"; mono MoreGDI.exe ;;
 013) excel 013_ChartDemoVB/src ChartDemoVB.dll ;;
+014) mono "$(out stubs/WebHost)/WebHost.exe" "$root/014_UseToolBar/src" 8080 ;;
 015) place "$root/004_XMLCF/src/latlong.xml" /windows; cd "$(out 015_ReadXMLCF/src)"; mono ReadXMLCF.exe ;;
 016) cd "$(out 016_MessagingSample/src)"; mono MessagingSample.exe ;;
 017) receiver COM5; cd "$(out 017_PPCReadCommPort/src)"; mono PPCReadCommPort.exe ;;

@@ -1,11 +1,13 @@
 /*
- * One job each of 008_ChartDemoCS, 010_CChecker, 016_MessagingSample and 017_PPCReadCommPort, through the parts'
+ * The jobs of 008_ChartDemoCS, 010_CChecker, 014_UseToolBar, 016_MessagingSample and 017_PPCReadCommPort, through the parts'
  * own classes; the forms' private members are reached by name.
  */
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Net;
 using System.Reflection;
+using System.Text.RegularExpressions;
 using System.Threading;
 using System.Windows.Forms;
 using NUnit.Framework;
@@ -39,6 +41,11 @@ namespace CsTests
 			}
 		}
 
+		static void WaitForPort(int port)
+		{
+			Pump(() => { try { new System.Net.Sockets.TcpClient("127.0.0.1", port).Close(); return true; } catch (System.Net.Sockets.SocketException) { return false; } }, 10000);
+		}
+
 		[Test]
 		public void ChartButtonFillsTheTenProductsAndChartsThem()
 		{
@@ -48,7 +55,7 @@ namespace CsTests
 			var server = Process.Start(new ProcessStartInfo("mono", Path.Combine(Root(), "stubs/SqlServer/bin/Debug/net48/SqlServer.exe")) { UseShellExecute = false });
 			try
 			{
-				Pump(() => { try { new System.Net.Sockets.TcpClient("127.0.0.1", 1433).Close(); return true; } catch (System.Net.Sockets.SocketException) { return false; } }, 5000);
+				WaitForPort(1433);
 				// As Excel opens the workbook: Sheet1 holds cmdChart, the code-behind starts, Open is raised.
 				var application = new Excel.Application();
 				var workbook = application.AddWorkbook();
@@ -70,6 +77,81 @@ namespace CsTests
 			finally
 			{
 				server.Kill();
+			}
+		}
+
+		// The site of 014 on the web host stand-in, as start.sh serves it; pages are fetched and posted
+		// back with their hidden fields, as a browser does.
+		static Process WebSite()
+		{
+			var host = Process.Start(new ProcessStartInfo("mono", Path.Combine(Root(), "stubs/WebHost/bin/Debug/net48/WebHost.exe") + " " + Path.Combine(Root(), "014_UseToolBar/src") + " 8091") { UseShellExecute = false });
+			WaitForPort(8091);
+			return host;
+		}
+
+		static string Send(CookieContainer cookies, string page, string previous = null, string fields = null)
+		{
+			var request = (HttpWebRequest)WebRequest.Create("http://127.0.0.1:8091/" + page);
+			request.CookieContainer = cookies;
+			if (previous != null)
+			{
+				foreach (Match hidden in Regex.Matches(previous, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
+					fields += "&" + hidden.Groups[1].Value + "=" + Uri.EscapeDataString(hidden.Groups[2].Value);
+				request.Method = "POST";
+				request.ContentType = "application/x-www-form-urlencoded";
+				using (var writer = new StreamWriter(request.GetRequestStream()))
+					writer.Write(fields);
+			}
+			using (var reader = new StreamReader(request.GetResponse().GetResponseStream()))
+				return reader.ReadToEnd();
+		}
+
+		[Test]
+		public void SiteSignsInAndShowsEachRoleItsToolbar()
+		{
+			var site = WebSite();
+			try
+			{
+				var cookies = new CookieContainer();
+				string page = Send(cookies, "mainpage.aspx");
+				string login = "Login.aspx?ReturnUrl=%2fmainpage.aspx";
+				StringAssert.Contains(">Bad Login<", Send(cookies, login, page, "TextBoxUserName=Morgan&TextBoxPassword=wrong&ButtonLogin=Login"));
+				page = Send(cookies, login, page, "TextBoxUserName=Morgan&TextBoxPassword=morgan-pw&ButtonLogin=Login");
+				StringAssert.Contains("id=\"AdministratorsToolbar\"", page);
+				page = Send(cookies, "mainpage.aspx", page, "AdministratorsToolbar_1=Add+Users");
+				StringAssert.Contains(">Adding Users...<", page);
+				StringAssert.Contains(">Doing news...<", Send(cookies, "mainpage.aspx", page, "UsersToolbar_1=News"));
+
+				cookies = new CookieContainer();
+				page = Send(cookies, login, Send(cookies, login), "TextBoxUserName=Jordan&TextBoxPassword=jordan-pw&ButtonLogin=Login");
+				StringAssert.Contains("id=\"UsersToolbar\"", page);
+				StringAssert.DoesNotContain("AdministratorsToolbar", page);
+			}
+			finally
+			{
+				site.Kill();
+				site.WaitForExit();
+			}
+		}
+
+		[Test]
+		public void FontsPageRendersTheTextWithTheChosenOptions()
+		{
+			var site = WebSite();
+			try
+			{
+				var cookies = new CookieContainer();
+				string login = "Login.aspx?ReturnUrl=%2fmainpage.aspx";
+				string page = Send(cookies, login, Send(cookies, login), "TextBoxUserName=Taylor&TextBoxPassword=taylor-pw&ButtonLogin=Login");
+				page = Send(cookies, "mainpage.aspx", page, "UsersToolbar_4=Fonts");
+				StringAssert.Contains("id=\"OptionsToolbar\"", page);
+				page = Send(cookies, "fontplay.aspx", page, "OptionsToolbar_1=Fish+%26+Chips&OptionsToolbar_3=0&OptionsToolbar_5=on&OptionsToolbar_7=on&OptionsToolbar_10=1");
+				StringAssert.Contains("<FONT size=5 color=\"Red\"><b><u>Fish &amp; Chips</FONT>", page);
+			}
+			finally
+			{
+				site.Kill();
+				site.WaitForExit();
 			}
 		}
 
