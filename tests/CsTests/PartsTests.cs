@@ -77,6 +77,7 @@ namespace CsTests
 			finally
 			{
 				server.Kill();
+				server.WaitForExit();
 			}
 		}
 
