@@ -4,9 +4,9 @@
 # the root of the file system, so the part's data files are placed there first.
 set -e
 root=$(cd "$(dirname "$0")" && pwd)
-export MONO_IOMAP=all LANG=C LD_LIBRARY_PATH=$root/stubs/lib
+export MONO_IOMAP=all LANG=C LD_LIBRARY_PATH=$root/stubs/lib FONTCONFIG_FILE=$root/fonts.conf
 run=$(mktemp -d)
-trap 'kill $(jobs -p) 2>/dev/null; rm -rf "$run"' EXIT
+trap 'kill $(jobs -p) 2>/dev/null || true; rm -rf "$run"' EXIT
 out() { echo "$root/$1/bin/Debug/net48"; }
 place() { mkdir -p "$2"; cp "$1" "$2/"; }
 # new Bitmap(path) reads through libgdiplus, which MONO_IOMAP does not reach: there the device
