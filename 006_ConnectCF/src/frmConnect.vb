@@ -112,6 +112,7 @@ Partial Public Class frmConnect
 			intOnline = False
 		Finally
 			request = Nothing
+			If Not response Is Nothing Then response.Close()
 			response = Nothing
 		End Try
 	End Function
@@ -136,6 +137,7 @@ Partial Public Class frmConnect
 			response = CType(request.GetResponse, HttpWebResponse)
 			Dim _ResponseFromServer As Stream = response.GetResponseStream
 			Dim _BitMap As New Bitmap(_ResponseFromServer)
+			response.Close()
 			Return _BitMap
 		Catch ex As Exception
 			

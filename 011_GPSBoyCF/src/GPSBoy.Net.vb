@@ -81,7 +81,8 @@ Public Class GPSBoyCF
             myCompass.BmpFile = AppPath & "compass.bmp"
             myCompass.Bearing = 0
             picCompass.Image = myCompass.Bitmap
-            picSatTrack.Image = New Bitmap(AppPath & "TarWeb.bmp")
+            ' A copy, as the compass makes: the bitmap read from the file is not drawn on screen.
+            picSatTrack.Image = New Bitmap(New Bitmap(AppPath & "TarWeb.bmp"))
             tbbGo.Style = ToolBarButtonStyle.PushButton
         Catch eX As Exception
         End Try
@@ -221,11 +222,18 @@ Public Class GPSBoyCF
                 ' Replay advances five lines per tick. With the 10 ms interval that SelectPort
                 ' sets for port 0, this replays much faster than live input.
                 If myGPS.Emulate Then
+                    Static replayEnd As Date
                     For i = 1 To 5
                         Dim line As String = fEmulate.ReadLine()
-                        ' The end of the replay file stops the GPS, as Stop would.
+                        ' The end of the replay file stops the GPS, as Stop would, once the reading
+                        ' thread has had a pass (100 ms) to parse the last lines and a tick has
+                        ' shown them.
                         If line Is Nothing Then
-                            StopGPS()
+                            If replayEnd = Nothing Then replayEnd = Now
+                            If Now > replayEnd.AddMilliseconds(300) Then
+                                StopGPS()
+                                replayEnd = Nothing
+                            End If
                             Exit For
                         End If
                         myGPS.Input = line & vbCrLf

@@ -177,6 +177,7 @@ Public Class Map
             ' A copy, since SetPixel cannot draw on the GIF's indexed pixels; the new map is centred
             ' on the position asked for.
             m_bmp = New Bitmap(New Bitmap(stream))
+            hwResponse.Close()
             m_lat = lat
             m_lng = lng
         Catch ex As Exception
