@@ -391,6 +391,8 @@ namespace SmartDeviceApplication1
 					// Restores every row in the DataSet to its last accepted values, not just the
 					// current row.
 					oDs.RejectChanges(); 
+					// The text boxes show the restored values at once.
+					((CurrencyManager)this.BindingContext[oDs.Tables["Employees"]]).Refresh();
 				}
 				catch (SqlCeException err2)
 				{ 

@@ -33,6 +33,11 @@ namespace Inventory
 		private System.Data.DataSet m_oDs = null;
 		private System.Data.SqlServerCe.SqlCeDataAdapter m_oDA = null;
 		private System.Data.SqlServerCe.SqlCeConnection m_oCn = null;
+		/// <summary>
+		/// The one view of the Products table that the product combo and the text boxes are bound
+		/// to; a category change only changes its RowFilter.
+		/// </summary>
+		private System.Data.DataView m_oDv = null;
 		private System.Windows.Forms.Button btnSynchronize;
 		private System.Windows.Forms.Button btnSave;
 		private System.Windows.Forms.Button btnExit;
@@ -177,9 +182,8 @@ namespace Inventory
 
 		private void btnSave_Click(object sender, System.EventArgs e)
 		{
-			// Commit changes in bound TextBoxs
-			int position = this.BindingContext[m_oDs.Tables["Products"]].Position;
-			m_oDs.Tables["Products"].Rows[position].EndEdit();
+			// Commit changes in bound TextBoxs, to the product shown
+			this.BindingContext[m_oDv].EndCurrentEdit();
 
 			if (m_oDs.HasChanges())
 			{
@@ -229,7 +233,11 @@ namespace Inventory
 					rlt = MessageBox.Show(sMsg, "Inventory", MessageBoxButtons.YesNo, 
 						MessageBoxIcon.Information, MessageBoxDefaultButton.Button1);
 					if (rlt == DialogResult.Yes)
+					{
 						m_oDs.RejectChanges();
+						// The text boxes show the restored values at once.
+						((CurrencyManager)this.BindingContext[m_oDv]).Refresh();
+					}
 				}
 			}
 			catch(SqlCeException exSql)
@@ -345,28 +353,28 @@ namespace Inventory
 				// For example, CategoryID 3 gives the row filter "CategoryID = 3". The view is
 				// sorted by ProductName and shows current rows only, so deleted rows are hidden.
 				Category oCategory = (Category) this.cboCategory.SelectedItem;
-				DataView dv = new DataView(this.m_oDs.Tables["Products"], 
-					"CategoryID = " + Convert.ToString(oCategory.CategoryID),
-					"ProductName", DataViewRowState.CurrentRows);
+				string sFilter = "CategoryID = " + Convert.ToString(oCategory.CategoryID);
+				// The view is made and bound once; later categories only change its filter, so
+				// no earlier view or binding is left to take the edits.
+				if (this.m_oDv != null)
+					this.m_oDv.RowFilter = sFilter;
+				else
+				{
+					DataView dv = new DataView(this.m_oDs.Tables["Products"], sFilter,
+						"ProductName", DataViewRowState.CurrentRows);
+					this.m_oDv = dv;
 
-				// Old bindings must go before binding to the new view; adding a second binding for
-				// the same Text property would throw.
-				this.cboProduct.DataBindings.Clear();
-				this.txtUnitPrice.DataBindings.Clear();
-				this.txtUnitsInStock.DataBindings.Clear();
-				this.txtUnitsOnOrder.DataBindings.Clear();
-				this.txtReorderLevel.DataBindings.Clear();
+					this.cboProduct.DataSource = dv;
+					this.cboProduct.DisplayMember = "ProductName";
+					this.cboProduct.ValueMember = "ProductID";
 
-				this.cboProduct.DataSource = dv;
-				this.cboProduct.DisplayMember = "ProductName";
-				this.cboProduct.ValueMember = "ProductID";
-
-				// The combo and the text boxes share dv and so one position: choosing a product
-				// moves the text boxes to that row.
-				this.txtUnitPrice.DataBindings.Add("Text", dv, "UnitPrice");
-				this.txtUnitsInStock.DataBindings.Add("Text", dv, "UnitsInStock");		
-				this.txtUnitsOnOrder.DataBindings.Add("Text", dv, "UnitsOnOrder");		
-				this.txtReorderLevel.DataBindings.Add("Text", dv, "ReorderLevel");
+					// The combo and the text boxes share dv and so one position: choosing a product
+					// moves the text boxes to that row.
+					this.txtUnitPrice.DataBindings.Add("Text", dv, "UnitPrice");
+					this.txtUnitsInStock.DataBindings.Add("Text", dv, "UnitsInStock");		
+					this.txtUnitsOnOrder.DataBindings.Add("Text", dv, "UnitsOnOrder");		
+					this.txtReorderLevel.DataBindings.Add("Text", dv, "ReorderLevel");
+				}
 		
 				// In a category with no products this throws, and the catches disable editing.
 				this.cboProduct.SelectedIndex = 0;
