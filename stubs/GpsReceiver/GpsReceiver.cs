@@ -33,9 +33,14 @@ class GpsReceiver
 		{
 			var start = DateTime.UtcNow;
 			var bytes = Encoding.ASCII.GetBytes(Sentences(track, t, start));
-			output.Write(bytes, 0, bytes.Length);
-			output.Flush();
-			Thread.Sleep(bytes.Length * 10 * 1000 / Baud);
+			// A byte at a time, each when the line would have carried it (ten bits a byte).
+			for (int i = 0; i < bytes.Length; i++)
+			{
+				output.WriteByte(bytes[i]);
+				output.Flush();
+				var due = TimeSpan.FromSeconds((i + 1) * 10.0 / Baud) - (DateTime.UtcNow - start);
+				Thread.Sleep(due > TimeSpan.Zero ? due : TimeSpan.Zero);
+			}
 			var wait = TimeSpan.FromSeconds(1) - (DateTime.UtcNow - start);
 			Thread.Sleep(wait > TimeSpan.Zero ? wait : TimeSpan.Zero);
 		}

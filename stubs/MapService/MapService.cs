@@ -3,7 +3,7 @@
  * An HTTP proxy on this machine: the start commands point http_proxy at it, so the programs keep
  * their URLs. A mapgen request gets a GIF of iwd x iht pixels drawn from lat, lon, wid and ht: a
  * grid line every 0.01 degree, the centre marked and its coordinates written; any other GET
- * answers 200 with a short page.
+ * answers 200 with a short page, and a request that cannot be read 400.
  * Usage: mono MapService.exe [port]   (default 8123, on 127.0.0.1)
  */
 using System;
@@ -26,7 +26,8 @@ class MapService
 		while (true)
 		{
 			var client = listener.AcceptTcpClient();
-			new Thread(() => Serve(client)) { IsBackground = true }.Start();
+			// A client that hangs up ends its own thread only.
+			new Thread(() => { try { Serve(client); } catch (IOException) { } }) { IsBackground = true }.Start();
 		}
 	}
 
@@ -40,20 +41,30 @@ class MapService
 			while (!string.IsNullOrEmpty(reader.ReadLine())) { }
 			if (request == null)
 				return;
-			string url = request.Split(' ')[1];
 			byte[] body;
-			string type;
-			if (url.Contains("/cgi-bin/mapgen"))
+			string type, status = "200 OK";
+			try
 			{
-				body = Map(Query(url));
-				type = "image/gif";
+				string url = request.Split(' ')[1];
+				if (url.Contains("/cgi-bin/mapgen"))
+				{
+					body = Map(Query(url));
+					type = "image/gif";
+				}
+				else
+				{
+					body = Encoding.ASCII.GetBytes("<html><body>ok</body></html>");
+					type = "text/html";
+				}
 			}
-			else
+			catch (Exception e)
 			{
-				body = Encoding.ASCII.GetBytes("<html><body>ok</body></html>");
-				type = "text/html";
+				// A request line or map query that cannot be read (a missing or non-numeric value).
+				status = "400 Bad Request";
+				body = Encoding.ASCII.GetBytes(e.Message);
+				type = "text/plain";
 			}
-			var head = Encoding.ASCII.GetBytes("HTTP/1.0 200 OK\r\nContent-Type: " + type + "\r\nContent-Length: " + body.Length + "\r\nConnection: close\r\n\r\n");
+			var head = Encoding.ASCII.GetBytes("HTTP/1.0 " + status + "\r\nContent-Type: " + type + "\r\nContent-Length: " + body.Length + "\r\nConnection: close\r\n\r\n");
 			stream.Write(head, 0, head.Length);
 			stream.Write(body, 0, body.Length);
 		}

@@ -2,7 +2,8 @@
  * Stand-in for Windows CE's coredll.dll serial-port calls, for Mono on Linux (built as
  * stubs/lib/libcoredll.so, found through LD_LIBRARY_PATH). CreateFile("COMn:") opens the
  * serial device or pty that the environment variable COREDLL_COMn names; the other calls act on
- * that file descriptor: real reads and writes, the read timeouts honoured, the baud rate applied.
+ * that file descriptor: real reads and writes, the read timeouts honoured, the baud rate applied
+ * where the device takes it.
  */
 #include <errno.h>
 #include <fcntl.h>
@@ -21,6 +22,8 @@ typedef struct { int length, baud; } DCB;
 #define MAXHANDLES 1024
 #define MAXDWORD 0xFFFFFFFFu
 static COMMTIMEOUTS timeouts[MAXHANDLES];
+/* The rate SetCommState last set on each handle, which a pty may not take (14400, 28800). */
+static int rates[MAXHANDLES];
 static __thread int last_error;
 
 static int valid(int h)
@@ -48,12 +51,17 @@ int CreateFile(const char *name, int access, int share, int security, int dispos
 		return -1;
 	}
 	struct termios t;
+	rates[fd] = 0;
 	if (tcgetattr(fd, &t) == 0) {
 		cfmakeraw(&t);
 		tcsetattr(fd, TCSANOW, &t);
+		for (size_t i = 0; i < sizeof speeds / sizeof *speeds; i++)
+			if (speeds[i].code == cfgetospeed(&t))
+				rates[fd] = speeds[i].rate;
 	}
-	/* A new port returns at once with what has arrived, until SetCommTimeouts says otherwise. */
-	timeouts[fd] = (COMMTIMEOUTS){MAXDWORD, 0, 0, 0, 0};
+	/* A new port's reads wait as a device's serial driver starts them, until SetCommTimeouts says
+	 * otherwise: 250 ms between bytes, and 10 ms a byte plus 100 ms in all. */
+	timeouts[fd] = (COMMTIMEOUTS){250, 10, 100, 10, 100};
 	return fd;
 }
 
@@ -129,14 +137,10 @@ int WriteFile(int h, const unsigned char *buf, int count, int *written, int over
 
 int GetCommState(int h, DCB *dcb)
 {
-	struct termios t;
-	if (!valid(h) || tcgetattr(h, &t) != 0)
+	if (!valid(h))
 		return 0;
 	dcb->length = sizeof(DCB);
-	dcb->baud = 0;
-	for (size_t i = 0; i < sizeof speeds / sizeof *speeds; i++)
-		if (speeds[i].code == cfgetospeed(&t))
-			dcb->baud = speeds[i].rate;
+	dcb->baud = rates[h];
 	return 1;
 }
 
@@ -151,6 +155,7 @@ int SetCommState(int h, DCB *dcb)
 			cfsetospeed(&t, speeds[i].code);
 			tcsetattr(h, TCSANOW, &t);
 		}
+	rates[h] = dcb->baud;
 	return 1;
 }
 
