@@ -18,7 +18,7 @@ namespace CsTests
 	[TestFixture]
 	public class PartsTests
 	{
-		static object Member(object target, string name)
+		internal static object Member(object target, string name)
 		{
 			return target.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).GetValue(target);
 		}
@@ -222,16 +222,19 @@ namespace CsTests
 				var label = (Label)Member(form, "label1");
 				((Button)Member(form, "btnOpenFile")).PerformClick();
 				StringAssert.StartsWith("opened COM5:", label.Text);
+				// A rate that the pty does not take is still the port's rate from then on.
+				((TextBox)Member(form, "textBox2")).Text = "14400";
+				((Button)Member(form, "btnConfigure")).PerformClick();
 				((TextBox)Member(form, "textBox2")).Text = "4800";
 				((Button)Member(form, "btnConfigure")).PerformClick();
-				StringAssert.EndsWith(" baud, setting to: 4800 baud.", label.Text);
-				// The read loop runs until Close Port; a timer presses it once NMEA text shows.
-				string seen = "";
-				var timer = new System.Windows.Forms.Timer { Interval = 50 };
-				timer.Tick += (s, e) => { if (label.Text.Contains("$GP") || label.Text.Contains(",")) { seen = label.Text; timer.Stop(); ((Button)Member(form, "btnCloseFile")).PerformClick(); } };
+				Assert.AreEqual("was: 14400 baud, setting to: 4800 baud.", label.Text);
+				// The read loop runs until Close Port; a timer looks at the label twenty times, then presses it.
+				var seen = new System.Collections.Generic.List<string>();
+				var timer = new System.Windows.Forms.Timer { Interval = 100 };
+				timer.Tick += (s, e) => { seen.Add(label.Text); if (seen.Count == 20) { timer.Stop(); ((Button)Member(form, "btnCloseFile")).PerformClick(); } };
 				timer.Start();
 				((Button)Member(form, "btnReadFile")).PerformClick();
-				Assert.That(seen, Does.Contain(","));
+				Assert.That(seen.FindAll(text => text.Contains(",")).Count, Is.GreaterThanOrEqualTo(16), string.Join("|", seen));
 				Assert.AreEqual("Closed COM5: Successfully", label.Text);
 				form.Close();
 			}

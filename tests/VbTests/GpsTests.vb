@@ -24,10 +24,10 @@ Public Class GpsTests
     Public Sub ReplayedSentencesGivePositionSpeedAltitudeAndSatellites()
         Dim gps As New GPS
         gps.Emulate = True
-        Assert.IsTrue(gps.StartGPS())
         For Each line As String In File.ReadAllLines("disney.gps").Take(5)
             gps.Input = line & vbCrLf
         Next
+        Assert.IsTrue(gps.StartGPS())
         WaitFor(gps, 3)
         gps.CloseGPS()
         Assert.AreEqual("SATS OK", gps.Status)
@@ -54,6 +54,49 @@ Public Class GpsTests
             Assert.AreEqual(-81.509, gps.Lng, 0.005)
         Finally
             Kill(receiver)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub ReplayEndsOnTheLastFixOfTheFile()
+        Dim form As New GPSBoyCF
+        form.Show()
+        CType(Member(form, "mnuFileEmulate"), MenuItem).PerformClick()
+        ' As Go does with disney.gps chosen in its dialog.
+        form.GetType().GetField("fEmulate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, New StreamReader("disney.gps"))
+        Assert.IsTrue(form.myGPS.StartGPS())
+        Dim timer As Timer = Member(form, "Timer1")
+        timer.Enabled = True
+        Dim until As Date = Now.AddSeconds(60)
+        While timer.Enabled AndAlso Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+        Assert.IsFalse(timer.Enabled)
+        Assert.AreEqual("08:44:30", CType(Member(form, "lblUTC"), Label).Text)
+        form.Close()
+    End Sub
+
+    <Test>
+    Public Sub MoveMapCentresANewMapOnEachPosition()
+        Dim service As Process = MapService(8128)
+        Try
+            Dim form As New MapSaved
+            form.Show()
+            Dim gps As GPS = Member(form, "PlotGPS")
+            Dim map As Map = Member(form, "m_Map")
+            For Each lat As Double In New Double() {28.39, 28.4, 28.41}
+                gps.Lat = lat
+                gps.Lng = -81.5
+                Dim started As Date = Now
+                CType(Member(form, "btnUpdateMap"), Button).PerformClick()
+                Assert.That(Now - started, Iz.LessThan(TimeSpan.FromSeconds(10)))
+                Assert.AreEqual(lat, map.centerlat)
+                Assert.AreSame(map.Bitmap, CType(Member(form, "picMap"), PictureBox).Image)
+            Next
+            form.Close()
+        Finally
+            Kill(service)
         End Try
     End Sub
 

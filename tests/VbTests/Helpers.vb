@@ -80,6 +80,16 @@ Module Helpers
         Return server
     End Function
 
+    ''' <summary>
+    ''' The map service stand-in on port, made the web proxy as start.sh makes it through http_proxy.
+    ''' </summary>
+    Function MapService(ByVal port As Integer) As Process
+        Dim service As Process = Process.Start(New ProcessStartInfo("mono", Output("stubs/MapService") & "/MapService.exe " & port) With {.UseShellExecute = False})
+        Threading.Thread.Sleep(1500)
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:" & port)
+        Return service
+    End Function
+
     Sub Kill(ByVal p As Process)
         If Not p.HasExited Then p.Kill()
         p.WaitForExit()

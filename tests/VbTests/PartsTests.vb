@@ -1,11 +1,37 @@
 Imports System.IO
 
 ''' <summary>
-''' One job each of 002_ThreadsCF, 005_GDIPlusWritingtoMemory, 007_CommCF, 012_MoreGDI and
-''' 018_GetMap, through the parts' own classes.
+''' One job each of 001_GrafixCF, 002_ThreadsCF, 005_GDIPlusWritingtoMemory, 006_ConnectCF,
+''' 007_CommCF, 012_MoreGDI, 013_ChartDemoVB and 018_GetMap, through the parts' own classes.
 ''' </summary>
 <TestFixture>
 Public Class PartsTests
+
+    <Test>
+    Public Sub EllipseAndDiagonalAreDrawnInTheColourOfTheMoment()
+        ' The device path is a file name in the working folder, as start.sh places it.
+        Environment.CurrentDirectory = Output("001_GrafixCF/src")
+        Process.Start("cp", Path.Combine(Root(), "001_GrafixCF/src/sample.jpg") & " ""\Program Files\Grafix-CF\sample.jpg""").WaitForExit()
+        Dim form As New Grafix_CF.Form1
+        form.Show()
+        Dim box As PictureBox = Member(form, "PBox")
+        CType(Member(form, "btnDraw"), Button).PerformClick()
+        Assert.IsNull(box.Image)
+        CType(Member(form, "btnWork"), Button).PerformClick()
+        Dim painted As New Bitmap(box.Width, box.Height)
+        Using g As Graphics = Graphics.FromImage(painted)
+            Invoke(form, "PBox_Paint", box, New PaintEventArgs(g, box.ClientRectangle))
+        End Using
+        Assert.AreEqual(Color.Red.ToArgb(), painted.GetPixel(box.Width \ 2 - 1, 0).ToArgb())
+        CType(Member(form, "btnBMP"), Button).PerformClick()
+        CType(Member(form, "btnDraw"), Button).PerformClick()
+        Dim drawn As Bitmap = box.Image
+        Assert.AreEqual(200, drawn.Width)
+        For a As Integer = 1 To drawn.Height - 1
+            Assert.AreEqual(Color.Red.ToArgb(), drawn.GetPixel(a, a).ToArgb(), "pixel " & a)
+        Next
+        form.Close()
+    End Sub
 
     <Test>
     Public Sub WorkerCountsUntilQuit()
@@ -60,6 +86,33 @@ Public Class PartsTests
     End Sub
 
     <Test>
+    Public Sub ConnectShowsPingAndMapEachTimeAndZeroWithoutService()
+        Dim service As Process = MapService(8127)
+        Dim form As New Connect_CF.frmConnect
+        form.Show()
+        Dim connect As Button = Member(form, "btnConnect")
+        Dim ping As Label = Member(form, "txtPing")
+        Dim map As PictureBox = Member(form, "picGet")
+        Try
+            For i As Integer = 1 To 3
+                ping.Text = ""
+                map.Image = Nothing
+                Dim started As Date = Now
+                connect.PerformClick()
+                Assert.That(Now - started, Iz.LessThan(TimeSpan.FromSeconds(10)), "Connect " & i)
+                StringAssert.EndsWith(" ms", ping.Text)
+                Assert.AreEqual(300, map.Image.Width)
+            Next
+        Finally
+            Kill(service)
+        End Try
+        connect.PerformClick()
+        Assert.AreEqual("0 ms", ping.Text)
+        Assert.IsNull(map.Image)
+        form.Close()
+    End Sub
+
+    <Test>
     Public Sub CommPortSendsALineAndReadsTheReply()
         Dim partner As Process = SerialPort("COM2", "sed -u s/^/reply-/")
         Try
@@ -79,6 +132,32 @@ Public Class PartsTests
         Dim missing As New Comm_CF.MSCommSDE
         missing.PortID = 9
         Assert.AreEqual(-1, missing.OpenPort())
+    End Sub
+
+    <Test>
+    Public Sub ChartButtonFillsTheTenProductsAndChartsThem()
+        Dim server As Process = SqlServer()
+        Try
+            ' As Excel opens the workbook: Sheet1 holds cmdChart, the code-behind starts, Open is raised.
+            Dim application As New Microsoft.Office.Interop.Excel.Application
+            Dim workbook As Microsoft.Office.Interop.Excel.Workbook = application.AddWorkbook()
+            Dim sheet As Microsoft.Office.Interop.Excel.Worksheet = workbook.AddWorksheet("Sheet1")
+            Dim button As New Microsoft.Vbe.Interop.Forms.CommandButton
+            sheet.AddOLEObject("cmdChart", button)
+            Dim codeBehind As New ChartDemoVB.OfficeCodeBehind
+            codeBehind._Startup(application, workbook)
+            workbook.RaiseOpen()
+            button.PerformClick()
+            button.PerformClick()
+            Assert.AreEqual("Cote de Blaye", sheet.Range("A5").Value)
+            Assert.AreEqual(263.5D, CDec(sheet.Range("B5").Value))
+            Assert.AreEqual("Rossle Sauerkraut", sheet.Range("A14").Value)
+            Dim charts As Microsoft.Office.Interop.Excel.ChartObjects = sheet.ChartObjects()
+            Assert.AreEqual(1, charts.Count)
+            Assert.AreEqual("$A$5:$B$14", CType(charts.Item(1), Microsoft.Office.Interop.Excel.ChartObject).Chart.SourceData.Address)
+        Finally
+            Kill(server)
+        End Try
     End Sub
 
     <Test>
@@ -102,10 +181,8 @@ Public Class PartsTests
 
     <Test>
     Public Sub GetMapFetchesADifferentMapForEachPosition()
-        Dim service As Process = Process.Start(New ProcessStartInfo("mono", Output("stubs/MapService") & "/MapService.exe 8129") With {.UseShellExecute = False})
+        Dim service As Process = MapService(8129)
         Try
-            Threading.Thread.Sleep(1500)
-            Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:8129")
             Environment.CurrentDirectory = Output("018_GetMap/src")
             ' The stored map's device path is a file name in the working folder, as start.sh places it.
             Process.Start("cp", Path.Combine(Root(), "018_GetMap/src/Hampton01.bmp") & " ""\windows\Hampton01.bmp""").WaitForExit()
@@ -122,6 +199,14 @@ Public Class PartsTests
             Assert.AreNotSame(stored, first)
             Assert.AreEqual(300, first.Width)
             Assert.AreNotEqual(Pixels(first), Pixels(second))
+            ' A scale that is no number gets no map and keeps the one shown; the next Get works.
+            Dim scale As TextBox = Member(form, "txtScale")
+            scale.Text = "abc"
+            button.PerformClick()
+            Assert.AreSame(second, picture.Image)
+            scale.Text = "0.040"
+            button.PerformClick()
+            Assert.AreNotSame(second, picture.Image)
             form.Close()
         Finally
             Kill(service)
