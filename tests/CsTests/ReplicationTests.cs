@@ -18,14 +18,18 @@ namespace CsTests
 	{
 		string device, publisher;
 
-		// The forms' device paths lie under the root; a database already there is put back afterwards.
-		void Device(string path)
+		// Shows the form and synchronizes, making its database at its device path (under the root
+		// here); a database already there is put back afterwards.
+		Form Synchronized(Form form, string path)
 		{
 			device = path;
 			if (File.Exists(device))
 				File.Move(device, device + ".before-test");
 			publisher = Path.Combine(Path.GetTempPath(), "test-publisher-" + Guid.NewGuid() + ".db");
 			Environment.SetEnvironmentVariable("SQLCE_PUBLISHER_DB", publisher);
+			form.Show();
+			Click(form, "btnSynchronize", "Yes", "OK");
+			return form;
 		}
 
 		[TearDown]
@@ -87,10 +91,7 @@ namespace CsTests
 		[Test]
 		public void EmployeeEditIsSavedAndGoesUpAtTheNextSynchronize()
 		{
-			Device("/program files/smartdeviceapplication1/TestDB1.sdf");
-			var form = new SmartDeviceApplication1.Replication();
-			form.Show();
-			Click(form, "btnSynchronize", "Yes", "OK");
+			var form = Synchronized(new SmartDeviceApplication1.Replication(), "/program files/smartdeviceapplication1/TestDB1.sdf");
 			var names = (ComboBox)PartsTests.Member(form, "cboName");
 			Assert.AreEqual(5, names.Items.Count);
 			Assert.AreEqual("Buchanan, Steven", names.Text);
@@ -106,10 +107,7 @@ namespace CsTests
 		[Test]
 		public void EmployeeEditDiscardedIsGoneAtOnce()
 		{
-			Device("/program files/smartdeviceapplication1/TestDB1.sdf");
-			var form = new SmartDeviceApplication1.Replication();
-			form.Show();
-			Click(form, "btnSynchronize", "Yes", "OK");
+			var form = Synchronized(new SmartDeviceApplication1.Replication(), "/program files/smartdeviceapplication1/TestDB1.sdf");
 			((ComboBox)PartsTests.Member(form, "cboName")).SelectedIndex = 2;
 			Type(form, "txtCity", "Leeds");
 			Click(form, "btnSave", "No");
@@ -121,10 +119,7 @@ namespace CsTests
 		[Test]
 		public void InventoryEditAfterACategoryChangeLandsInTheProductShownAlone()
 		{
-			Device("/program files/CF/Inventory/TestDB1.sdf");
-			var form = new Inventory.Replication();
-			form.Show();
-			Click(form, "btnSynchronize", "Yes", "OK");
+			var form = Synchronized(new Inventory.Replication(), "/program files/CF/Inventory/TestDB1.sdf");
 			var categories = (ComboBox)PartsTests.Member(form, "cboCategory");
 			var products = (ComboBox)PartsTests.Member(form, "cboProduct");
 			Assert.AreEqual("Beverages", categories.Text);
@@ -146,10 +141,7 @@ namespace CsTests
 		[Test]
 		public void InventoryCancelDiscardsAnEdit()
 		{
-			Device("/program files/CF/Inventory/TestDB1.sdf");
-			var form = new Inventory.Replication();
-			form.Show();
-			Click(form, "btnSynchronize", "Yes", "OK");
+			var form = Synchronized(new Inventory.Replication(), "/program files/CF/Inventory/TestDB1.sdf");
 			((ComboBox)PartsTests.Member(form, "cboProduct")).SelectedIndex = 1;
 			Type(form, "txtUnitsOnOrder", "12");
 			Click(form, "btnSave", "No");
