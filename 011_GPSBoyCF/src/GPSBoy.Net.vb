@@ -230,12 +230,12 @@ Public Class GPSBoyCF
                         ' shown them.
                         If line Is Nothing Then
                             If replayEnd = Nothing Then replayEnd = Now
-                            If Now > replayEnd.AddMilliseconds(300) Then
-                                StopGPS()
-                                replayEnd = Nothing
-                            End If
+                            If Now > replayEnd.AddMilliseconds(300) Then StopGPS()
                             Exit For
                         End If
+                        ' Any line read means the end is yet to come, also after a Stop pressed
+                        ' while the last lines were waiting.
+                        replayEnd = Nothing
                         myGPS.Input = line & vbCrLf
                     Next
                 End If
