@@ -356,8 +356,13 @@ namespace Inventory
 				string sFilter = "CategoryID = " + Convert.ToString(oCategory.CategoryID);
 				// The view is made and bound once; later categories only change its filter, so
 				// no earlier view or binding is left to take the edits.
+				// The position goes back to the first product first, as a shorter list would
+				// leave it outside.
 				if (this.m_oDv != null)
+				{
+					this.BindingContext[this.m_oDv].Position = 0;
 					this.m_oDv.RowFilter = sFilter;
+				}
 				else
 				{
 					DataView dv = new DataView(this.m_oDs.Tables["Products"], sFilter,

@@ -45,6 +45,12 @@ namespace CsTests
 		// the buttons named.
 		static void Click(Form form, string button, params string[] answers)
 		{
+			Answer(button, () => ((Button)PartsTests.Member(form, button)).PerformClick(), answers);
+		}
+
+		// Does what a user does and answers the message boxes that it shows, as Click.
+		static void Answer(string what, Action act, params string[] answers)
+		{
 			var queue = new Queue<string>(answers);
 			var answered = new List<Form>();
 			var pressed = new List<string>();
@@ -61,9 +67,9 @@ namespace CsTests
 				choice.PerformClick();
 			};
 			timer.Start();
-			((Button)PartsTests.Member(form, button)).PerformClick();
+			act();
 			timer.Stop();
-			Assert.AreEqual(answers, pressed, "message boxes shown by " + button);
+			Assert.AreEqual(answers, pressed, "message boxes shown by " + what);
 		}
 
 		// Types into a bound text box and leaves it, as a user moving on to a button does.
@@ -124,7 +130,8 @@ namespace CsTests
 			var products = (ComboBox)PartsTests.Member(form, "cboProduct");
 			Assert.AreEqual("Beverages", categories.Text);
 			Assert.AreEqual(new[] { "Chai", "Chang", "Guarana Fantastica" }, products.Items.Cast<object>().Select(products.GetItemText));
-			categories.SelectedIndex = 2;
+			products.SelectedIndex = 2;
+			Answer("a category change", () => categories.SelectedIndex = 2);
 			products.SelectedIndex = 1;
 			Assert.AreEqual("Teatime Chocolate Biscuits", products.Text);
 			Type(form, "txtUnitsInStock", "40");
