@@ -36,7 +36,9 @@ Public Class Form1
             gxGraphics = PBox.CreateGraphics
             ' Nothing here sets m_drawtype, so PBox_Paint does not redraw this circle on a later
             ' repaint.
-            gxGraphics.DrawEllipse(New Pen(Color.Blue), 0, 0, PBox.Width - 2, PBox.Height - 2)
+            Using pen As New Pen(Color.Blue)
+                gxGraphics.DrawEllipse(pen, 0, 0, PBox.Width - 2, PBox.Height - 2)
+            End Using
             gxGraphics.Dispose()
         Catch gError As Exception
             MsgBox(gError.Message, MsgBoxStyle.OkOnly, "Error")
@@ -54,12 +56,17 @@ Public Class Form1
 
     Private Sub btnBMP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBMP.Click
         Dim bmp As New Bitmap("\Program Files\Grafix-CF\sample.jpg")
+        ' The image shown before is released once replaced.
+        Dim old As Image = PBox.Image
         PBox.Image = bmp
+        If old IsNot Nothing Then old.Dispose()
     End Sub
 
     Private Sub btnDraw_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDraw.Click
         If PBox.Image Is Nothing Then Exit Sub
-        ' Copies the image so its pixels can be set, then assigns the copy back.
+        ' Copies the image so its pixels can be set, then assigns the copy back and releases the
+        ' image it replaces.
+        Dim old As Image = PBox.Image
         Dim bmp As New Bitmap(PBox.Image)
         Dim a As Integer
         ' Sets pixels (a, a) up to the shorter side; a 200 by 150 image gets (1,1) through
@@ -70,6 +77,7 @@ Public Class Form1
             End If
         Next
         PBox.Image = bmp
+        old.Dispose()
     End Sub
 
     Private Sub PBox_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PBox.Paint
@@ -81,7 +89,9 @@ Public Class Form1
 
         Select Case m_drawtype
             Case 1
-                gx.DrawEllipse(New Pen(m_color), 0, 0, PBox.Width - 2, PBox.Height - 2)
+                Using pen As New Pen(m_color)
+                    gx.DrawEllipse(pen, 0, 0, PBox.Width - 2, PBox.Height - 2)
+                End Using
             Case 2
                 If PBox.Image IsNot Nothing Then
                     bmp = New Bitmap(PBox.Image)
@@ -90,6 +100,7 @@ Public Class Form1
                         gx.DrawImage(bmp, 0, a * 5)
                         Application.DoEvents()
                     Next
+                    bmp.Dispose()
                 End If
         End Select
 

@@ -45,9 +45,13 @@ Public Class Threading
 
     Private Sub btnSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSet.Click
         ' The worker reads m_Sleep on every pass, so a new pause takes effect after the current
-        ' sleep ends; Go resets it to 1000.
-        m.Sleep = CType(txtSleep.Text, Integer)
-        Timer1.Interval = CType(txtTimer.Text, Integer)
+        ' sleep ends; Go resets it to 1000. A value that is no number, a negative pause or a timer
+        ' interval under 1 is not taken.
+        Try
+            m.Sleep = CType(txtSleep.Text, Integer)
+            Timer1.Interval = CType(txtTimer.Text, Integer)
+        Catch ex As Exception
+        End Try
     End Sub
 
     Private Sub btnGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGo.Click
@@ -82,6 +86,7 @@ Public Class Thredd
             Return m_Sleep
         End Get
         Set(ByVal Value As Integer)
+            If Value < 0 Then Throw New ArgumentOutOfRangeException("Sleep")
             m_Sleep = Value
         End Set
     End Property
@@ -93,6 +98,8 @@ Public Class Thredd
     End Property
 
     Public Sub Go()
+        ' A worker that is already running goes on counting; a second one is not started.
+        If m_Running Then Exit Sub
         m_Value = 0
         ' Pause is reset to 1000 on every Go, replacing any value set earlier with Set.
         m_Sleep = 1000

@@ -269,8 +269,8 @@ namespace SmartDeviceApplication1
 				repl = new SqlCeReplication();
 				// credentials for Publisher 
 				repl.Publisher = "replserver.example"; 
-				repl.PublisherLogin = "sa"; 
-				repl.PublisherPassword = "<publisher-password>";		
+				repl.PublisherLogin = System.Configuration.ConfigurationManager.AppSettings["PublisherLogin"]; 
+				repl.PublisherPassword = System.Configuration.ConfigurationManager.AppSettings["PublisherPassword"];		
 				// SQL Server CE Server Agent URL and credentials 
 				repl.InternetUrl = "http://replserver.example/sqlce/sscesa20.dll";
 				repl.InternetLogin = "iusr_replserver";       
@@ -310,8 +310,10 @@ namespace SmartDeviceApplication1
 				MessageBox.Show("Message: " + err.Message.ToString() + "\nNative Error: " + err.NativeError.ToString(),
 					"Replication",MessageBoxButtons.OK,MessageBoxIcon.Warning,MessageBoxDefaultButton.Button1);
 			}			
-			catch(Exception)
-			{}  
+			catch(Exception err)
+			{
+				MessageBox.Show(err.Message, "Replication");
+			}  
 			finally
 			{
 				// Ensure we dispose so we are not left pointing to the database
@@ -366,8 +368,10 @@ namespace SmartDeviceApplication1
 		{	
 			// The binding position is the row currently shown; ending its edit pushes pending text
 			// box changes into the row, so Update or RejectChanges sees them.
+			// With no rows shown the position is -1 and there is no edit to end.
 			int iPos = this.BindingContext[oDs.Tables["Employees"]].Position; 
-			oDs.Tables["Employees"].Rows[iPos].EndEdit(); 		
+			if (iPos >= 0)
+				oDs.Tables["Employees"].Rows[iPos].EndEdit(); 		
 			if (MessageBox.Show("Are you sure you want to save? Pressing No will discard all changes.", "Northwind",MessageBoxButtons.YesNo, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button1)==DialogResult.Yes)
 			{		
 				try 
@@ -377,10 +381,14 @@ namespace SmartDeviceApplication1
 					oDA.Update(oDs,"Employees"); 
 					oDs.AcceptChanges(); 
 				}
-				catch (SqlCeException)
-				{}
-				catch (Exception)
-				{}
+				catch (SqlCeException err)
+				{
+					MessageBox.Show(err.Message);
+				}
+				catch (Exception err)
+				{
+					MessageBox.Show(err.Message);
+				}
 				catch
 				{} 
 			}

@@ -66,8 +66,8 @@ Partial Public Class frmXMLRead
         ' Absolute device path, so the file must sit in that folder on the handheld.
         FName = "\Program Files\XML-CF\latlong.xml"
 
-        ' Any failure to open or parse the file is swallowed, which leaves the states list empty
-        ' and the form usable.
+        ' Any failure to open or parse the file is shown in a message, which leaves the states list
+        ' empty and the form usable.
         Try
             fs = New FileStream(FName, FileMode.Open)
 
@@ -89,7 +89,7 @@ Partial Public Class frmXMLRead
                 lbxStates.Items.Add(i)
             Next
         Catch ex As Exception
-            ' Do nothing
+            MessageBox.Show(ex.Message)
         Finally
             ' Closing the stream here is fine because xd.Load has already read the whole file into
             ' memory. It also runs when Load throws.

@@ -29,12 +29,14 @@ Public Class Form1
     Private Sub cmdMemGraphicOne_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdMemGraphicOne.Click
         Dim MyfrmGraphics1 As New frmGraphics1
         MyfrmGraphics1.ShowDialog()
+        MyfrmGraphics1.Dispose()
 
     End Sub
 
     Private Sub cmdTextFromDB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTextFromDB.Click
         Dim myfrmGraphicsStringFromDB As New frmGraphicsStringFromDB
         myfrmGraphicsStringFromDB.ShowDialog()
+        myfrmGraphicsStringFromDB.Dispose()
     End Sub
 
     ''' <summary>
@@ -43,6 +45,7 @@ Public Class Form1
     Private Sub cmdDBText2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDBText2.Click
         Dim myfrmGraphicsStringFromDB2 As New frmGraphicsStringFromDB2
         myfrmGraphicsStringFromDB2.ShowDialog()
+        myfrmGraphicsStringFromDB2.Dispose()
     End Sub
 
 End Class

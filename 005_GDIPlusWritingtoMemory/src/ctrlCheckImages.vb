@@ -88,27 +88,26 @@ Public Class ctrlCheckImages
         Dim MGraphic As Graphics = e.Graphics
         Dim MString As String = pvtName
         MySize = MGraphic.MeasureString(MString, drawFont)
-        ' Example: with TextWidth 0 and a name measuring 120.4 by 24.6, the stored width is 120,
-        ' the strip is 120 by 25 and the control becomes 122 by 25.
+        ' Example: with TextWidth 0 and a name measuring 120.4 by 24.6, the stored width is 146
+        ' (the name after the 26 pixels left for the check box), the strip is 146 by 25 and the
+        ' control becomes 148 by 25.
         If pvtRectangleWidth > 0 Then
             'this example allows you to set a minimum rectangle fields 
             'width (i.e. a minimum size)
             MGraphic.FillRectangle(fillBrush, _
             New Rectangle(0, 0, pvtRectangleWidth, CInt(MySize.Height)))
         Else
-            pvtRectangleWidth = CInt(MySize.Width)
+            pvtRectangleWidth = CInt(MySize.Width) + 26
             'if you set the Width to be displayed the width has to 
             'be calculated as the Rectangle is Drawn
             MGraphic.FillRectangle(fillBrush, _
-            New Rectangle(0, 0, CInt(MySize.Width), CInt(MySize.Height)))
+            New Rectangle(0, 0, pvtRectangleWidth, CInt(MySize.Height)))
         End If
         ' The text starts at x 26 so it clears the 16-pixel-wide check box placed at the left
         ' edge.
         MGraphic.DrawString( _
         MString, drawFont, drawBrush, 26, 0)
         Me.Size = New Size(pvtRectangleWidth + 2, CInt(MySize.Height))
-
-        MGraphic.Dispose()
 
     End Sub
 

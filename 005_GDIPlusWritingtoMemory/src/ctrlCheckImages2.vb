@@ -55,7 +55,7 @@ Public Class ctrlCheckImages2
 
     ''' <summary>
     ''' A positive value fixes the strip width; zero lets the first paint measure the name and store
-    ''' its rounded width here.
+    ''' its rounded width, with the 26 pixels before the name, here.
     ''' </summary>
     Public Property TextWidth() As Integer
         Get
@@ -95,19 +95,17 @@ Public Class ctrlCheckImages2
             MGraphic.FillRectangle(fillBrush, _
             New Rectangle(0, 0, pvtRectangleWidth, CInt(MySize.Height)))
         Else
-            pvtRectangleWidth = CInt(MySize.Width)
+            pvtRectangleWidth = CInt(MySize.Width) + 26
             'if you set the Width to be displayed the width has to 
             'be calculated as the Rectangle is Drawn
             MGraphic.FillRectangle(fillBrush, _
-            New Rectangle(0, 0, CInt(MySize.Width), CInt(MySize.Height)))
+            New Rectangle(0, 0, pvtRectangleWidth, CInt(MySize.Height)))
         End If
         Me.lblText.BackColor = BackColor
         ' The label renders the name over the strip, but the size was measured with drawFont, so
         ' that measurement drives only the strip and the control size, not the label's own font.
         Me.lblText.Text = MString
         Me.Size = New Size(pvtRectangleWidth + 2, CInt(MySize.Height))
-
-        MGraphic.Dispose()
 
     End Sub
 

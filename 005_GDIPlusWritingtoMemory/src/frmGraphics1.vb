@@ -27,7 +27,10 @@ Public Class frmGraphics1
 
     Private Sub cmdCreateText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCreateText.Click
         ' Every click replaces the bitmap with a new one, so earlier text is dropped. Graphics can
-        ' draw only on a bitmap whose pixels are not indexed.
+        ' draw only on a bitmap whose pixels are not indexed. The text goes at the X and Y offsets
+        ' typed; Val reads one that is no number as 0.
+        iX = Val(txtX.Text)
+        iY = Val(txtY.Text)
         ImageFortext = New Bitmap(773, 1060, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
         Dim grfxBitmap As Graphics = Graphics.FromImage(ImageFortext)
         MySize = grfxBitmap.MeasureString(txtGraphicText.Text, drawFont)

@@ -99,7 +99,7 @@ Partial Public Class frmConnect
 			RTi_2 = New TimeSpan(Now.Ticks)
 			E = Now.Ticks
 			
-			Online = (RTi_2.Milliseconds - RTi_1.Milliseconds)
+			Online = RTi_2.Subtract(RTi_1).TotalMilliseconds
 			If response.StatusCode = 200 Then
 				' Only a status of 200 replaces the earlier value with the whole elapsed time in
 				' milliseconds.
@@ -125,24 +125,24 @@ Partial Public Class frmConnect
 		End If
 		
 		
+		Dim response As HttpWebResponse
 		Try
 			
 			Dim url As String
-			url = "http://tiger.census.gov/cgi-bin/mapgen?&lat=" & lat & "&lon=" & lng & "&wid=1&ht=1&iwd=300&iht=300"
+			url = "http://tiger.census.gov/cgi-bin/mapgen?&lat=" & lat.ToString(Globalization.CultureInfo.InvariantCulture) & "&lon=" & lng.ToString(Globalization.CultureInfo.InvariantCulture) & "&wid=1&ht=1&iwd=300&iht=300"
 			
 			Dim request As HttpWebRequest
-			Dim response As HttpWebResponse
 			request = CType(WebRequest.Create(url), HttpWebRequest)
 			request.ContentType = "image/gif"
 			response = CType(request.GetResponse, HttpWebResponse)
 			Dim _ResponseFromServer As Stream = response.GetResponseStream
 			Dim _BitMap As New Bitmap(_ResponseFromServer)
-			response.Close()
 			Return _BitMap
 		Catch ex As Exception
 			
 		Finally
-			
+			' The response is closed whether or not its picture could be read.
+			If Not response Is Nothing Then response.Close()
 		End Try
 	End Function
 	

@@ -85,31 +85,22 @@ Public Class MSCommSDE
     Structure DCB
         Public DCBlength As Integer
         Public BaudRate As Integer
-        Public fBinary As Integer
-        Public fParity As Integer
-        Public fOutxCtsFlow As Integer
-        Public fOutxDsrFlow As Integer
-        Public fDtrControl As Integer
-        Public fDsrSensitivity As Integer
-        Public fTXContinueOnXoff As Integer
-        Public fOutX As Integer
-        Public fInX As Integer
-        Public fErrorChar As Integer
-        Public fNull As Integer
-        Public fRtsControl As Integer
-        Public fAbortOnError As Integer
-        Public fDummy As Integer
+        ' The flags are bits of one word, as the driver reads them: fBinary, fParity, fOutxCtsFlow,
+        ' fOutxDsrFlow, fDtrControl (two bits from bit 4), fDsrSensitivity, fTXContinueOnXoff,
+        ' fOutX, fInX, fErrorChar, fNull, fRtsControl (two bits from bit 12), fAbortOnError.
+        Public fBits As Integer
         Public wReserved As Short
         Public XonLim As Short
         Public XoffLim As Short
         Public ByteSize As Byte
         Public Parity As Byte
         Public StopBits As Byte
-        Public XonChar As Char
-        Public XoffChar As Char
-        Public ErrorChar As Char
-        Public EofChar As Char
-        Public EvtChar As Char
+        ' One-byte characters.
+        Public XonChar As Byte
+        Public XoffChar As Byte
+        Public ErrorChar As Byte
+        Public EofChar As Byte
+        Public EvtChar As Byte
         Public wReserved1 As Short
     End Structure
 
@@ -206,9 +197,9 @@ Public Class MSCommSDE
     Sub New()
 
         m_Parity = ParityValues.NOPARITY
-        ' The value 1 is written into DCB.StopBits, but only when Speed is later set on an open
-        ' port.
-        m_StopBits = StopBitValues.ONE5STOPBITS
+        ' One stop bit, as the 8 data bits take; written into DCB.StopBits only when Speed is later
+        ' set on an open port.
+        m_StopBits = StopBitValues.ONESTOPBIT
         m_BPS = BaudValues.BPS48
 
         m_RTSControl = RTSControlValues.RTS_CONTROL_ENABLE
@@ -258,10 +249,13 @@ Public Class MSCommSDE
             ' Structure voor Time out naar INT veranderen
             Dim tmr As COMMTIMEOUTS
 
-            ' Reads the current timeouts first so that only ReadIntervalTimeout changes; the value
-            ' is also kept in m_Timeout whatever the calls return.
+            ' Reads the current timeouts first so that only the read timeouts change: a read waits
+            ' at most Value ms in all, so it returns when no data comes. The value is also kept in
+            ' m_Timeout whatever the calls return, and OpenPort applies it to the new handle.
             GetCommTimeouts(CInt(m_HComm), tmr)
             tmr.ReadIntervalTimeout = Value
+            tmr.ReadTotalTimeoutMultiplier = 0
+            tmr.ReadTotalTimeoutConstant = Value
             SetCommTimeouts(CInt(m_HComm), tmr)
 
             m_Timeout = Value
@@ -310,6 +304,7 @@ Public Class MSCommSDE
 
             ' Openen van een bestand om met de Com poort om te gaan.
             m_HComm = CreateFile("COM" & CStr(m_Port) & ":", &HC0000000, 0, 0, OPEN_EXISTING, 0, 0)
+            Timeout = m_Timeout
 
         Catch
             ' Bij een error nul teruggeven. Een kleine hoeveelheid tijd geven om zeker te weten dat alle handels opdrachten gelezen zijn.
@@ -395,7 +390,7 @@ Public Class MSCommSDE
 
     ' Reset het aantal gelezen characters
 
-    Private NumRead As Long
+    Private NumRead As Integer
     ''' <summary>
     ''' Guards against re-entry: the DoEvents call inside Input lets a timer tick or click call
     ''' Input again during a read, and that nested call returns Nothing.
@@ -419,7 +414,7 @@ Public Class MSCommSDE
                     NumRead = 0
 
                     ' vraag het Com poort bestand om data in de "m_InBuff" buffer te zetten.
-                    rc = ReadFile(CInt(m_HComm), m_InBuff, m_InBuff.Length, CInt(NumRead), 0)
+                    rc = ReadFile(CInt(m_HComm), m_InBuff, m_InBuff.Length, NumRead, 0)
                     ' Processes pending UI messages after the blocking read, which is why the
                     ' bReading guard is needed.
                     System.Windows.Forms.Application.DoEvents()
@@ -432,9 +427,9 @@ Public Class MSCommSDE
                     Else
 
                         Dim tmp As String
-                        ' Decodes the whole buffer, not just the bytes read. The buffer is then
-                        ' zeroed so that the next call does not return stale data.
-                        tmp = BAtoStr(m_InBuff)
+                        ' Only the NumRead bytes read are returned. The buffer is then zeroed so
+                        ' that the next call does not return stale data.
+                        tmp = BAtoStr(m_InBuff).Substring(0, NumRead)
                         Array.Clear(m_InBuff, 0, m_InBuff.Length)
                         bReading = False
                         Return tmp
@@ -481,8 +476,7 @@ Public Class MSCommSDE
             ' reach the driver only at that point.
             rc = GetCommState(CInt(m_HComm), posdcb)
             posdcb.BaudRate = m_BPS
-            posdcb.fDtrControl = m_DTRControl
-            posdcb.fRtsControl = m_RTSControl
+            posdcb.fBits = (posdcb.fBits And Not &H3030) Or (CInt(m_DTRControl) << 4) Or (CInt(m_RTSControl) << 12)
             posdcb.Parity = CByte(m_Parity)
             posdcb.StopBits = CByte(m_StopBits)
             rc = SetCommState(CInt(m_HComm), posdcb)

@@ -33,6 +33,7 @@ Partial Class frmCommCF
         Me.txtStatus = New System.Windows.Forms.Label
         Me.btnSend = New System.Windows.Forms.Button
         Me.Timer1 = New System.Windows.Forms.Timer
+        Me.Timer1.Enabled = True
         Me.btnRecv = New System.Windows.Forms.Button
         Me.Label1 = New System.Windows.Forms.Label
         Me.txtBaud = New System.Windows.Forms.TextBox

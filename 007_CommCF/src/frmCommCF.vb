@@ -27,8 +27,9 @@ Public Class frmCommCF
 
     Private Sub frmCommCF_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        ' Create a new MSCommSDE object.
+        ' Create a new MSCommSDE object; COM1 is chosen until another port is.
         com = New MSCommSDE
+        Me.cmbCOM.SelectedIndex = 0
     End Sub
 
     Private Sub btnOpen_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOpen.Click
@@ -46,9 +47,13 @@ Public Class frmCommCF
         ' Set the serial speed.
         If com.IsOpen Then
             ' Speed is set only after opening because its setter applies the rate to the driver
-            ' only while the port is open. CInt throws on non-numeric text, and the enum cast
-            ' accepts any number; for example "4800" becomes BPS48.
-            com.Speed = CType(CInt(Me.txtBaud.Text), MSCommSDE.BaudValues)
+            ' only while the port is open. CInt throws on non-numeric text, shown in the status,
+            ' and the enum cast accepts any number; for example "4800" becomes BPS48.
+            Try
+                com.Speed = CType(CInt(Me.txtBaud.Text), MSCommSDE.BaudValues)
+            Catch ex As Exception
+                Me.txtStatus.Text = ex.Message
+            End Try
         End If
 
     End Sub

@@ -113,8 +113,8 @@ namespace Inventory
 				// Set the required properties for the SqlCeReplication object:
 				// Http mode
 				sqlcRepl.Publisher = "publisher.example";
-				sqlcRepl.PublisherLogin = "ReplUser";
-				sqlcRepl.PublisherPassword = "<publisher-password>";
+				sqlcRepl.PublisherLogin = System.Configuration.ConfigurationManager.AppSettings["PublisherLogin"];
+				sqlcRepl.PublisherPassword = System.Configuration.ConfigurationManager.AppSettings["PublisherPassword"];
 				sqlcRepl.InternetUrl = "http://publisher.example/sqlce/sscesa20.dll";
 				sqlcRepl.InternetLogin = "iusr_publisher";
 				sqlcRepl.InternetPassword = "";

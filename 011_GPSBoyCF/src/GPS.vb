@@ -36,6 +36,10 @@ Public Class GPS
     ''' Filled by the Input setter and emptied by the reading thread on each emulated pass.
     ''' </summary>
     Private m_EmulateInput As String = ""
+    ''' <summary>
+    ''' The reading thread that StartGPS started last.
+    ''' </summary>
+    Private m_Thread As Threading.Thread
     Private m_Lat As Double = 0.0
     Private m_Long As Double = 0.0
     Private m_Speed As Double = 0.0
@@ -290,15 +294,16 @@ Public Class GPS
     Public ReadOnly Property Output() As String
         Get
             ' Hands back the accumulated log once and clears it. The reading thread appends live
-            ' input to m_LogString whether or not Logging is set; this getter only drains it while
-            ' Logging is True.
+            ' input to m_LogString only while Logging is set, and this getter drains it then.
             If Logging = True Then
 
-                Dim x As String = m_LogString
+                SyncLock Me
+                    Dim x As String = m_LogString
 
-                m_LogString = ""
+                    m_LogString = ""
 
-                Return x
+                    Return x
+                End SyncLock
             Else
                 Return ""
             End If
@@ -313,7 +318,9 @@ Public Class GPS
     Public WriteOnly Property Input() As String
         Set(ByVal value As String)
             ' Appends, so several writes between passes queue up and are parsed together.
-            m_EmulateInput &= value
+            SyncLock Me
+                m_EmulateInput &= value
+            End SyncLock
 
         End Set
 
@@ -343,8 +350,10 @@ Public Class GPS
             '******************************************
             m_Status = "PORT " & m_Port
             Dim gpsThread As System.Threading.Thread
-            ' Each call starts its own thread running GPSProcess.
+            ' Each call starts its own thread running GPSProcess; it becomes m_Thread, and a thread
+            ' started before it stops at its next pass.
             gpsThread = New System.Threading.Thread(AddressOf GPSProcess)
+            m_Thread = gpsThread
             ' A background thread, so closing the windows ends the program even while it reads.
             gpsThread.IsBackground = True
             gpsThread.Start()
@@ -411,7 +420,7 @@ Public Class GPS
     Sub GPSProcess()
 
         'I'll terminate the thread when I want to end it
-        While m_Processing
+        While m_Processing AndAlso Threading.Thread.CurrentThread Is m_Thread
 
             If CanRead Then
                 Try
@@ -422,17 +431,21 @@ Public Class GPS
                         ' Takes everything fed through Input so far and empties the queue for the
                         ' next pass.
                         m_strInput = ""
-                        m_strInput &= m_EmulateInput
-                        m_EmulateInput = ""
+                        SyncLock Me
+                            m_strInput &= m_EmulateInput
+                            m_EmulateInput = ""
+                        End SyncLock
                         If m_strInput Is Nothing Then
                             'I have no input to emulate, fake that the buffer is amepty
                             m_CanRead = False
                         End If
                     Else
-                        ' Live text is appended to the log unconditionally; Output decides whether
-                        ' to hand it out.
+                        ' Live text is appended to the log only while Logging is set; Output hands
+                        ' it out.
                         m_strInput = m_Comm.Input
-                        m_LogString &= m_strInput
+                        SyncLock Me
+                            If Logging Then m_LogString &= m_strInput
+                        End SyncLock
                     End If
 
                     '
@@ -487,7 +500,7 @@ Public Class GPS
             x = "$PRWIINIT,V,,,"
             x = x & DegToStr(m_Lat) & ",N,"
             ' West longitudes are stored negative, so negation turns the default -73 into 73 for
-            ' the W field; DegToStr(73) gives "73000000".
+            ' the W field; DegToStr(73) gives "7300.0000".
             x = x & DegToStr((0 - m_Long)) & ",W,0,0,M,0,T,"
             ' Time and date come from the device clock, not the receiver.
             x = x & TimeToStr() & ","
@@ -500,8 +513,7 @@ Public Class GPS
     End Sub
 
     Sub ParseInput()
-        ' After the first parse m_strUnparsed always ends with a carried CR LF, so this exit only
-        ' applies before any data has arrived.
+        ' Nothing is waiting: no data has arrived since the last whole sentence.
         If m_strUnparsed.Length = 0 Then Exit Sub
 
 
@@ -523,9 +535,10 @@ Public Class GPS
             m_strUnparsed = m_strUnparsed.Replace(vbLf, "")
             strSentences = m_strUnparsed.Split(New Char() {vbCr})
             ' The last piece, the text after the final CR or an empty string, is kept for the next
-            ' pass with CR LF appended; it also stays in strSentences and goes through the loop
-            ' below now.
-            m_strUnparsed = strSentences(strSentences.Length - 1) & vbCrLf
+            ' pass, where the rest of its sentence joins it; only the whole sentences before it go
+            ' through the loop below now.
+            m_strUnparsed = strSentences(strSentences.Length - 1)
+            ReDim Preserve strSentences(strSentences.Length - 2)
 
             '
             ' Hand each sentence to the parser for its type
@@ -577,8 +590,8 @@ Public Class GPS
             '  $GPRMC,hhmmss.ss,A,ddmm.mmmm,N,dddmm.mmmm,W,s.s,h.h,ddmmyy,d.d,W*hh
             strBuffer = inrmc.Split(New Char() {","c})
             ' Fields 9 and 1, for example 291002 and 123519.00, become "10-29-02 12:35:19 GMT"
-            ' before CDate parses them.
-            m_SatDate = CDate(StrToDate(strBuffer(9)) & " " & StrToTime(strBuffer(1)) & " GMT")
+            ' before they are parsed month first, in any culture; so are the numbers below.
+            m_SatDate = Date.Parse(StrToDate(strBuffer(9)) & " " & StrToTime(strBuffer(1)) & " GMT", Globalization.CultureInfo.InvariantCulture)
 
             ' Field 2 is the fix status: V sets AWAITING FIX, A sets SATS OK.
             If strBuffer(2).StartsWith("V") Then
@@ -589,20 +602,19 @@ Public Class GPS
                 m_Status = "NO DATA"
             End If
 
-            ' Hemisphere fields 4 and 6 are not read; longitude is always stored negative, as
-            ' west.
-            m_Lat = StrToDeg(strBuffer(3))
-            m_Long = -StrToDeg(strBuffer(5))
+            ' Hemisphere fields 4 and 6 give the signs: south and west are stored negative.
+            m_Lat = IIf(strBuffer(4) = "S", -1, 1) * StrToDeg(strBuffer(3))
+            m_Long = IIf(strBuffer(6) = "E", 1, -1) * StrToDeg(strBuffer(5))
 
             ' Field 7 is scaled by 1.151, turning knots into miles per hour: 10 becomes 11.51.
-            m_Speed = CSng(strBuffer(7)) * 1.151
+            m_Speed = Single.Parse(strBuffer(7), Globalization.CultureInfo.InvariantCulture) * 1.151
 
             ' Holds the highest speed seen since the object was created; nothing resets it.
             m_MaxSpeed = Math.Max(m_Speed, m_MaxSpeed)
 
             ' Fields convert in order, so a failure stops the update part way: an empty heading
             ' keeps the old bearing while status, position and speed are already new.
-            m_Bearing = CInt(CDbl(strBuffer(8)))
+            m_Bearing = CInt(Double.Parse(strBuffer(8), Globalization.CultureInfo.InvariantCulture))
 
         Catch ex As Exception
             Dim dum As Exception = ex
@@ -625,13 +637,13 @@ Public Class GPS
             ' $GPGGA,hhmmss.ss,ddmm.mmmm,a,ddmm.mmmm,a,x,xx,d.d,h.h,M,g.g,M,a.a,*hh<cr><lf>
             'http://www.techtoys.com.hk/tedworkshop/A2.htm
             strBuffer = ingga.Split(New Char() {","c})
-            ' GGA puts latitude in field 2 and longitude in field 4; hemispheres are ignored as in
-            ' ParseRMC.
-            m_Lat = StrToDeg(strBuffer(2))
-            m_Long = -StrToDeg((strBuffer(4)))
+            ' GGA puts latitude in field 2 and longitude in field 4, their hemispheres in fields 3
+            ' and 5, read as in ParseRMC.
+            m_Lat = IIf(strBuffer(3) = "S", -1, 1) * StrToDeg(strBuffer(2))
+            m_Long = IIf(strBuffer(5) = "E", 1, -1) * StrToDeg(strBuffer(4))
 
             ' Field 9 is metres; times 39.36 inches per metre over 12 gives feet: 100 becomes 328.
-            m_Alt = (CDbl(strBuffer(9)) * 39.36 / 12)
+            m_Alt = (Double.Parse(strBuffer(9), Globalization.CultureInfo.InvariantCulture) * 39.36 / 12)
 
 
         Catch ex As Exception
@@ -722,7 +734,7 @@ Public Class GPS
 
     ''' <summary>
     ''' Reads ddmm.mmmm: "4124.8963" splits into 41 and 24.8963 at two digits before the point;
-    ''' 24.8963 / 60 = 0.41493... is cut to "0.414", giving 41.414.
+    ''' 24.8963 / 60 = 0.41493..., giving 41.41493....
     ''' </summary>
     Function StrToDeg(ByVal curstr As String, Optional ByVal places As Integer = 3) As Double
         Try
@@ -738,13 +750,9 @@ Public Class GPS
             Dim secs As String
             secs = curstr.Substring(pointpos - 2, curstr.Length - (pointpos - 2))
 
-            'turn minutes into degrees.. max 5 return places for precision
-            secs = CStr(CDbl(secs) / 60)
-            If secs.Length > 5 Then
-                secs = secs.Substring(0, 5)
-            End If
+            'turn minutes into degrees, read with a decimal point in any culture, and
             'combine the cnts and the converted degrees and return as double
-            StrToDeg = CDbl(cnts) + CDbl(secs)
+            StrToDeg = CDbl(cnts) + Double.Parse(secs, Globalization.CultureInfo.InvariantCulture) / 60
         Catch ex As Exception
             ' No decimal point or an empty field makes Substring throw, so missing positions read
             ' as 0.
@@ -758,9 +766,8 @@ Public Class GPS
     'Convert a Value to Deg/Min/Sec in NMEA 183 format (ddmm.mmmm)
     Function DegToStr(ByVal degs As Double) As String
 
-        ' Scales by 100 and pads with zeros to eight characters: 41.0 gives "4100", then
-        ' "41000000".
-        DegToStr = CStr(degs * 100).PadRight(8, "0"c)
+        ' Whole degrees, then the fraction as minutes: 41.5 gives "4130.0000".
+        DegToStr = (Int(degs) * 100 + (degs - Int(degs)) * 60).ToString("0000.0000", Globalization.CultureInfo.InvariantCulture)
 
     End Function
 
@@ -802,12 +809,12 @@ Public Class GPS
 
 
     Function TimeToStr() As String
-        ' 24-hour clock digits without separators, the hhmmss layout of NMEA time fields.
-        TimeToStr = Format(Now, "HHmmss")
+        ' 24-hour UTC clock digits without separators, the hhmmss layout of NMEA time fields.
+        TimeToStr = Format(Now.ToUniversalTime(), "HHmmss")
     End Function
     Function DateToStr() As String
-        ' Day first, the same ddmmyy order StrToDate expects in RMC sentences.
-        DateToStr = Format(Now, "ddMMyy")
+        ' Day first, the same ddmmyy order StrToDate expects in RMC sentences, in UTC.
+        DateToStr = Format(Now.ToUniversalTime(), "ddMMyy")
     End Function
 
 End Class

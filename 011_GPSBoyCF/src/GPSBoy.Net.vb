@@ -196,7 +196,7 @@ Public Class GPSBoyCF
                 lblLat.Text = myGPS.Lat
                 lblLong.Text = myGPS.Lng
                 lblDate.Text = myGPS.SatDate.Date
-                lblUTC.Text = Format(myGPS.SatDate, "hh:mm:ss")
+                lblUTC.Text = Format(myGPS.SatDate, "HH:mm:ss")
                 lblStatus.Text = myGPS.Status
                 lblAlt.Text = "Alt: " & myGPS.Altitude
                 lblTrack.Text = myCompass.Dir & " (" & myCompass.Bearing & ")"
@@ -413,7 +413,7 @@ Stream: dlgSaveOutput.InitialDirectory = AppPath
     End Sub
     ''' <summary>
     ''' Failures are swallowed so Stop can always be pressed. The timer is disabled only if CloseGPS
-    ''' did not throw.
+    ''' did not throw. The log and replay files are closed, and a later Go opens new ones.
     ''' </summary>
     Private Sub StopGPS()
         Try
@@ -421,17 +421,22 @@ Stream: dlgSaveOutput.InitialDirectory = AppPath
             Timer1.Enabled = False
             If Not IsNothing(fLogData) Then
                 fLogData.Close()
+                fLogData = Nothing
             End If
+            If Not IsNothing(fEmulate) Then fEmulate.Close()
         Catch ex As Exception
 
         End Try
     End Sub
     ''' <summary>
-    ''' The replay and log files are requested first; the timer starts once both are open and
-    ''' StartGPS reports success. A failure opening either file closes the GPS.
+    ''' The replay and log files are requested first, with the timer stopped and an earlier replay
+    ''' file closed; the timer starts once both are open and StartGPS reports success. A failure
+    ''' opening either file closes the GPS.
     ''' </summary>
     Private Sub Go()
         Try
+            Timer1.Enabled = False
+            If Not IsNothing(fEmulate) Then fEmulate.Close()
             If myGPS.Emulate Then fEmulate = New System.IO.StreamReader(GetEmulationFile())
             If myGPS.Logging Then fLogData = New System.IO.StreamWriter(GetOutputFile())
             If myGPS.StartGPS Then

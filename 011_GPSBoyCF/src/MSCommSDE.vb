@@ -119,7 +119,7 @@ Public Class MSCommSDE
     Private m_DTRControl As DTRControlValues
     Private m_RTSControl As RTSControlValues
     Private m_Parity As ParityValues = ParityValues.NOPARITY
-    Private m_StopBits As StopBitValues = StopBitValues.ONE5STOPBITS
+    Private m_StopBits As StopBitValues = StopBitValues.ONESTOPBIT
     Private m_Timeout As Integer    'Error checking timeout
     ''' <summary>
     ''' Receives the number of bytes WriteFile wrote, which BytesSent reports.
@@ -147,21 +147,17 @@ Public Class MSCommSDE
     Public Structure DCB
         ''' <summary>
         ''' Passed ByRef to GetCommState and SetCommState; this class writes only BaudRate,
-        ''' fDtrControl, fRtsControl, Parity and StopBits.
+        ''' fDtrControl, fRtsControl, Parity and StopBits. The flags are bits of fBits, as the
+        ''' driver reads them: fBinary, fParity, fOutxCtsFlow, fOutxDsrFlow, fDtrControl (two bits
+        ''' from bit 4), fDsrSensitivity, fTXContinueOnXoff, fOutX, fInX, fErrorChar, fNull,
+        ''' fRtsControl (two bits from bit 12), fAbortOnError.
         ''' </summary>
-        Dim DCBlength, BaudRate, _
-            fBinary, fParity, _
-            fOutxCtsFlow, fOutxDsrFlow, _
-            fDtrControl, fDsrSensitivity, _
-            fTXContinueOnXoff, fOutX, _
-            fInX, fErrorChar, _
-            fNull, fRtsControl, _
-            fAbortOnError, fDummy As Integer
+        Dim DCBlength, BaudRate, fBits As Integer
         Dim wReserved As Short
         Dim XonLim, XoffLim As Short
         Dim ByteSize, Parity, StopBits As Byte
         Dim XonChar, XoffChar, ErrorChar, _
-            EofChar, EvtChar As Char
+            EofChar, EvtChar As Byte
         Dim wReserved1 As Short
     End Structure
 
@@ -323,6 +319,7 @@ Public Class MSCommSDE
             ' open failed, and any earlier contents are discarded.
             ReDim m_InBuff(1000)
         End Try
+        Return m_HComm
 
     End Function
 
@@ -401,10 +398,8 @@ Public Class MSCommSDE
                         If rc = 0 Then
                             DumpError()
                         Else
-                            ' The whole buffer is decoded, not just NumRead bytes. Positions past
-                            ' the data are still zero from the last clear and come back as NUL
-                            ' characters, so the string is always BufferSize long.
-                            Dim strTemp As String = BAtoStr(m_InBuff)
+                            ' Only the NumRead bytes that arrived are returned.
+                            Dim strTemp As String = BAtoStr(m_InBuff).Substring(0, NumRead)
                             'Clear the buffer
                             Array.Clear(m_InBuff, 0, m_InBuff.Length)
                             bReading = False    'We can now read from the port
@@ -463,10 +458,9 @@ Public Class MSCommSDE
 
             'And reset it to user's input
             lpDCB.BaudRate = m_BPS
-            lpDCB.fDtrControl = m_DTRControl
-            lpDCB.fRtsControl = m_RTSControl
+            lpDCB.fBits = (lpDCB.fBits And Not &H3030) Or (m_DTRControl << 4) Or (m_RTSControl << 12)
             lpDCB.Parity = m_Parity
-            ' With the default ONE5STOPBITS this writes 1, which means one-and-a-half stop bits.
+            ' With the default ONESTOPBIT this writes 0, one stop bit.
             lpDCB.StopBits = m_StopBits
             rc = SetCommState(Me.HComm(), lpDCB)
             If rc = 0 Then

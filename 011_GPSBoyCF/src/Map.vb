@@ -145,6 +145,7 @@ Public Class Map
             Online = False
         Finally
             hwRequest = Nothing
+            If Not hwResponse Is Nothing Then hwResponse.Close()
             hwResponse = Nothing
         End Try
     End Function
@@ -154,15 +155,16 @@ Public Class Map
         ' If either coordinate is exactly zero, the current bitmap and URL are left unchanged.
         If lat = 0 Or lng = 0 Then Exit Sub
 
+        Dim hwResponse As System.Net.HttpWebResponse
         Try
             Dim hwRequest As System.Net.HttpWebRequest
-            Dim hwResponse As System.Net.HttpWebResponse
 
             'http://tiger.census.gov/cgi-bin/mapgen?&lat=28.3455&lon=-81.5002&wid=0.08&ht=0.08&iwd=300&iht=300
             '&mark=x
 
-            m_URL = "http://tiger.census.gov/cgi-bin/mapgen?&lat=" & lat & "&lon=" & lng & _
-                        "&wid=" & m_lngw & "&ht=" & m_latw & "&iwd=300&iht=300"
+            ' The numbers are written with a decimal point in any culture.
+            m_URL = "http://tiger.census.gov/cgi-bin/mapgen?&lat=" & lat.ToString(Globalization.CultureInfo.InvariantCulture) & "&lon=" & lng.ToString(Globalization.CultureInfo.InvariantCulture) & _
+                        "&wid=" & m_lngw.ToString(Globalization.CultureInfo.InvariantCulture) & "&ht=" & m_latw.ToString(Globalization.CultureInfo.InvariantCulture) & "&iwd=300&iht=300"
 
             ' The URL property returns the m_URL just built, so the request asks for a 300x300
             ' image that uses the current degree spans.
@@ -173,15 +175,17 @@ Public Class Map
             Dim stream As IO.Stream = hwResponse.GetResponseStream()
 
             ' The bitmap is replaced only if the stream decodes. Any failure is swallowed by the
-            ' empty Catch and leaves the previous map in place.
-            ' A copy, since SetPixel cannot draw on the GIF's indexed pixels; the new map is centred
-            ' on the position asked for.
-            m_bmp = New Bitmap(New Bitmap(stream))
-            hwResponse.Close()
+            ' empty Catch and leaves the previous map in place; the response is closed either way.
+            ' A copy, since SetPixel cannot draw on the GIF's indexed pixels, and the GIF is
+            ' released; the new map is centred on the position asked for.
+            Using gif As New Bitmap(stream)
+                m_bmp = New Bitmap(gif)
+            End Using
             m_lat = lat
             m_lng = lng
         Catch ex As Exception
         Finally
+            If Not hwResponse Is Nothing Then hwResponse.Close()
         End Try
     End Sub
 
@@ -195,9 +199,10 @@ Public Class Map
         Dim xdist As Double = (m_lat - lat) * (m_bmp.Height / m_latw)
         Dim ydist As Double = (m_lng - lng) * (m_bmp.Width / m_lngw)
 
-        ' Assigning these Doubles to Integer rounds them to the nearest pixel.
-        Dim xp As Integer = (m_bmp.Width / 2) - ydist
-        Dim yp As Integer = (m_bmp.Height / 2) + xdist
+        ' Assigning these Doubles to Integer rounds them to the nearest pixel; a point within half
+        ' a pixel of the right or bottom edge takes the last pixel.
+        Dim xp As Integer = Math.Min((m_bmp.Width / 2) - ydist, m_bmp.Width - 1)
+        Dim yp As Integer = Math.Min((m_bmp.Height / 2) + xdist, m_bmp.Height - 1)
 
         m_bmp.SetPixel(xp, yp, Color.Red)
 
@@ -219,14 +224,16 @@ Public Class Map
         Dim xdist As Double = (m_lat - lat) * (m_bmp.Height / m_latw)
         Dim ydist As Double = (m_lng - lng) * (m_bmp.Width / m_lngw)
 
-        Dim xp As Integer = (m_bmp.Width / 2) - ydist
-        Dim yp As Integer = (m_bmp.Height / 2) + xdist
+        Dim xp As Integer = Math.Min((m_bmp.Width / 2) - ydist, m_bmp.Width - 1)
+        Dim yp As Integer = Math.Min((m_bmp.Height / 2) + xdist, m_bmp.Height - 1)
 
         If m_xc = 0 And m_yc = 0 Then
             m_bmp.SetPixel(xp, yp, Color.Red)
         Else
             m_bmp.SetPixel(xp, yp, Color.Red)
-            gr.DrawLine(New Pen(Color.Red), xp, yp, m_xc, m_yc)
+            Using pen As New Pen(Color.Red)
+                gr.DrawLine(pen, xp, yp, m_xc, m_yc)
+            End Using
             ' After a segment is drawn, the map bitmap becomes the caller's img. Later plots and
             ' the size properties then use that image.
             m_bmp = img

@@ -40,8 +40,14 @@ Public Class MapSaved
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         ' ReadLine strips the line terminator, so CRLF is added back before each line is handed to
-        ' the GPS.
-        If PlotGPS.Emulate Then PlotGPS.Input = fEmulate.ReadLine & vbCrLf
+        ' the GPS. At the end of the file the replay stops, as Stop does.
+        If PlotGPS.Emulate Then
+            If fEmulate.Peek() < 0 Then
+                btnRead_Click(btnRead, EventArgs.Empty)
+                Exit Sub
+            End If
+            PlotGPS.Input = fEmulate.ReadLine & vbCrLf
+        End If
         ' Refresh repaints at once, so m_PlotMode is True only during this tick's repaint; any
         ' other repaint leaves the plot alone.
         m_PlotMode = True
@@ -58,16 +64,22 @@ Public Class MapSaved
             btnRead.Text = "Replay:"
             Timer1.Enabled = False
             PlotGPS.CloseGPS()
+            If Not fEmulate Is Nothing Then fEmulate.Close()
         Else
-            ' The timer starts only if StartGPS returns True, but the caption still changes to
-            ' Stop. Ticks run on the UI thread, so none can fire before the reader below is
-            ' opened.
-            If PlotGPS.StartGPS Then Timer1.Enabled = True
+            ' The reader is opened first; a file that cannot be opened is named in a message and
+            ' nothing starts. The timer starts only if StartGPS returns True, but the caption
+            ' still changes to Stop.
             If PlotGPS.Emulate Then
                 m_FName = txtReplay.Text
 
-                fEmulate = New System.IO.StreamReader(m_FName)
+                Try
+                    fEmulate = New System.IO.StreamReader(m_FName)
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message)
+                    Exit Sub
+                End Try
             End If
+            If PlotGPS.StartGPS Then Timer1.Enabled = True
             btnRead.Text = "Stop"
         End If
 
@@ -85,9 +97,11 @@ Public Class MapSaved
             dlgOpenSaved.InitialDirectory = "\"
             dlgOpenSaved.Filter = "GPS Files (*.gps)|*.gps|" & _
                 "All Files (*.*)|*.*"
-            dlgOpenSaved.ShowDialog()
-            m_FName = dlgOpenSaved.FileName
-            txtReplay.Text = m_FName
+            ' A cancelled dialog leaves the path as it was.
+            If dlgOpenSaved.ShowDialog() = DialogResult.OK Then
+                m_FName = dlgOpenSaved.FileName
+                txtReplay.Text = m_FName
+            End If
         Catch ex As Exception
 
         End Try

@@ -120,9 +120,13 @@ Friend Module Holes
             ' AddPolygon closes the figure itself, so no repeated first point is needed here.
             MyPath.AddPolygon(aPoint)
 
-            ' The fill comes first, so the outline drawn afterwards stays visible on top of it.
-            g.FillPath(New SolidBrush(pBackgroundColor), MyPath)
-            g.DrawPath(New Pen(pOutlineColor), MyPath)
+            ' The fill comes first, so the outline drawn afterwards stays visible on top of it. The
+            ' brush, pen and path are released once drawn.
+            Using brush As New SolidBrush(pBackgroundColor), pen As New Pen(pOutlineColor)
+                g.FillPath(brush, MyPath)
+                g.DrawPath(pen, MyPath)
+            End Using
+            MyPath.Dispose()
         End Sub
 
     End Class

@@ -32,7 +32,7 @@ namespace UseToolBar
 			// toolbar at top 200px.
 			string cssStr = "Z-INDEX: 101; LEFT: 170px; "
 				+"POSITION: absolute; TOP: 85px";
-			AdministratorsToolbar.CssClass = cssStr;
+			AdministratorsToolbar.Style.Value = cssStr;
 			// AutoPostBack makes a click post the form, so ButtonClick is raised on the server.
 			AdministratorsToolbar.AutoPostBack = true;
 			
@@ -71,7 +71,7 @@ namespace UseToolBar
 		{
 			string cssStr = "Z-INDEX: 101; LEFT: 170px; POSITION: absolute; \r\n" +
 				          "                  TOP: 200px";
-			UsersToolbar.CssClass = cssStr;
+			UsersToolbar.Style.Value = cssStr;
 			UsersToolbar.AutoPostBack = true;
 			
 			ToolbarLabel tl = new ToolbarLabel();

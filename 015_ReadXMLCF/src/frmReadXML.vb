@@ -20,8 +20,8 @@ Partial Public Class frmReadXML
 
     ''' <summary>
     ''' Reads the whole file into xd once, then fills the state list in document order, so each list
-    ''' index equals the index of that state's element under the root. Any exception is swallowed,
-    ''' which leaves the list empty or partly filled. The stream is closed in Finally because
+    ''' index equals the index of that state's element under the root. Any exception is shown in a
+    ''' message, which leaves the list empty or partly filled. The stream is closed in Finally because
     ''' xd.Load has already read everything.
     ''' </summary>
     Private Sub frmReadXML_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -40,6 +40,7 @@ Partial Public Class frmReadXML
                 lbxStates.Items.Add(sState)
             Next
         Catch exp As Exception
+            MessageBox.Show(exp.Message)
         Finally
             If fs IsNot Nothing Then
                 fs.Close()

@@ -38,8 +38,9 @@ namespace MessagingSample{
                 default:
                     throw new Exception("unsupported operation");
             }
-            // SenderForm must be assigned before any message arrives.
-            SenderForm.ResultBox.Text = result.ToString();
+            // SenderForm must be assigned before any message arrives. Messages arrive on the
+            // messaging thread, so the result box is set on the form's own thread.
+            SenderForm.Invoke((System.Windows.Forms.MethodInvoker)delegate { SenderForm.ResultBox.Text = result.ToString(); });
         }
     }
 }

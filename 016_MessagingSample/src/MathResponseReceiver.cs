@@ -8,10 +8,12 @@ namespace MessagingSample {
 
     public class MathResponseReceiver : SoapReceiver {
         /// <summary>
-        /// Must be set before replies arrive.
+        /// Must be set before replies arrive. Replies arrive on the messaging thread, so the text
+        /// box is set on the form's own thread.
         /// </summary>
         public Form1 SenderForm;
-        protected override void Receive(SoapEnvelope e) {SenderForm.ResultBox.Text = ((XmlNode)e).SelectSingleNode("//result").InnerText;
+        protected override void Receive(SoapEnvelope e) {string text = ((XmlNode)e).SelectSingleNode("//result").InnerText;
+            SenderForm.Invoke((System.Windows.Forms.MethodInvoker)delegate { SenderForm.ResultBox.Text = text; });
         }
     }
 }

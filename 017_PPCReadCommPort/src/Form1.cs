@@ -31,31 +31,20 @@ namespace PPCReadCommPort
         {
             public int DCBlength;
             public int BaudRate;
-            public int fBinary;
-            public int fParity;
-            public int fOutxCtsFlow;
-            public int fOutxDsrFlow;
-            public int fDtrControl;
-            public int fDsrSensitivity;
-            public int fTXContinueOnXoff;
-            public int fOutX;
-            public int fInX;
-            public int fErrorChar;
-            public int fNull;
-            public int fRtsControl;
-            public int fAbortOnError;
-            public int fDummy;
+            // The flags are bits of one word, as the driver reads them (see btnConfigure_Click).
+            public int fBits;
             public short wReserved;
             public short XonLim;
             public short XoffLim;
             public byte ByteSize;
             public byte Parity;
             public byte StopBits;
-            public char XonChar;
-            public char XoffChar;
-            public char ErrorChar;
-            public char EofChar;
-            public char EvtChar;
+            // One-byte characters.
+            public byte XonChar;
+            public byte XoffChar;
+            public byte ErrorChar;
+            public byte EofChar;
+            public byte EvtChar;
             public short wReserved1;
 
         }
@@ -295,19 +284,19 @@ namespace PPCReadCommPort
                 }
 
                 dcb.BaudRate = newBaudRate;
-                dcb.fBinary = 1;				/* Binary Mode (skip EOF check)*/
-                dcb.fParity = 1;				/* Enable Parity Check*/
-                dcb.fOutxCtsFlow = 0;			/* CTS Output Flow Control		*/
-                dcb.fOutxDsrFlow = 0;			/* DSR Output Flow Control*/
-                dcb.fDtrControl = 1;			/* DTR Flow Control*/
-                dcb.fDsrSensitivity = 0;		/* DSR Sensitivity*/
-                dcb.fTXContinueOnXoff = 1;		/* Continue TX when Xoff Sent */
-                dcb.fOutX = 0;					/* Output Soft (XON/XOFF) Flow Control*/
-                dcb.fInX = 0;					/* In Soft (XON/XOFF) Flow Control*/
-                dcb.fErrorChar = 0;				/* Enable Error Replacement */
-                dcb.fNull = 0;					/* Enable Null Stripping*/
-                dcb.fRtsControl = 1;			/* Rts Flow Control*/
-                dcb.fAbortOnError = 0;			/* Abort all Reads and Writes on Error*/
+                dcb.fBits = 1					/* fBinary: Binary Mode (skip EOF check)*/
+                    | 1 << 1					/* fParity: Enable Parity Check*/
+                    | 0 << 2					/* fOutxCtsFlow: CTS Output Flow Control		*/
+                    | 0 << 3					/* fOutxDsrFlow: DSR Output Flow Control*/
+                    | 1 << 4					/* fDtrControl (2 bits): DTR Flow Control*/
+                    | 0 << 6					/* fDsrSensitivity: DSR Sensitivity*/
+                    | 1 << 7					/* fTXContinueOnXoff: Continue TX when Xoff Sent */
+                    | 0 << 8					/* fOutX: Output Soft (XON/XOFF) Flow Control*/
+                    | 0 << 9					/* fInX: In Soft (XON/XOFF) Flow Control*/
+                    | 0 << 10					/* fErrorChar: Enable Error Replacement */
+                    | 0 << 11					/* fNull: Enable Null Stripping*/
+                    | 1 << 12					/* fRtsControl (2 bits): Rts Flow Control*/
+                    | 0 << 14;					/* fAbortOnError: Abort all Reads and Writes on Error*/
                 // Together with the next two lines, this gives 8 data bits, no parity and one stop
                 // bit, as the value comments list.
                 dcb.ByteSize = 8; //ByteSize				/* Number of Bits/Byte, 4-8*/

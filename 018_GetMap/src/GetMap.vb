@@ -54,32 +54,38 @@ Public Class GetMap
             Exit Sub
         End If
 
+        Dim hwrs As WebResponse
         Try
             Dim sr As Stream
             Dim sURL As String
             Dim req As HttpWebRequest
-            Dim hwrs As WebResponse
             ' txtScale.Text is used unparsed for both the width and the height, so the requested
-            ' area is square.
-            sURL = "http://tiger.census.gov/cgi-bin/mapgen?&lat=" & lat & "&lon=" & lng & "&wid=" & txtScale.Text & "&ht=" & txtScale.Text & "&iwd=300&iht=300"
+            ' area is square. The coordinates are written with a decimal point in any culture.
+            sURL = "http://tiger.census.gov/cgi-bin/mapgen?&lat=" & lat.ToString(Globalization.CultureInfo.InvariantCulture) & "&lon=" & lng.ToString(Globalization.CultureInfo.InvariantCulture) & "&wid=" & txtScale.Text & "&ht=" & txtScale.Text & "&iwd=300&iht=300"
             req = HttpWebRequest.Create(sURL)
             hwrs = req.GetResponse
             sr = hwrs.GetResponseStream()
-            ' If this line or any earlier step throws, the Catch below handles it before the
-            ' assignment happens, so m_bmp keeps its old image.
+            ' If this line or any earlier step throws, the Catch below shows why before the
+            ' assignment happens, so m_bmp keeps its old image. The image replaced is released.
+            Dim old As Bitmap = m_bmp
             m_bmp = New Bitmap(sr)
-            hwrs.Close()
+            old.Dispose()
         Catch e As Exception
+            MessageBox.Show(e.Message)
         Finally
-
+            If Not hwrs Is Nothing Then hwrs.Close()
         End Try
     End Sub
 
     Private Sub btnGet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGet.Click
         If Me.Online Then
             ' CType parses both text boxes as Doubles using the current culture. The scale is read
-            ' inside GetNewMap as raw text.
-            Me.GetNewMap(CType(txtLat.Text, Double), CType(txtLong.Text, Double))
+            ' inside GetNewMap as raw text. A box that holds no number is named in a message.
+            Try
+                Me.GetNewMap(CType(txtLat.Text, Double), CType(txtLong.Text, Double))
+            Catch ex As InvalidCastException
+                MessageBox.Show(ex.Message)
+            End Try
         End If
         ' Runs whether or not a download happened, so the box shows either the new map or the
         ' image already in m_bmp.

@@ -3,7 +3,7 @@
  * the sample calls. A SoapEnvelope is an XML document with a header carrying the action and a body;
  * SoapReceivers.Add listens for an address soap.tcp://host:port/path on this machine, and
  * SoapSender.Send writes the envelope there over TCP, so the receiver gets a parsed copy.
- * A receiver registered on a window's thread is called on that thread; what it throws is reported
+ * A receiver is called on the listening thread, not on the window's; what it throws is reported
  * on standard error and dropped, as a fault would be.
  */
 using System;
@@ -80,7 +80,6 @@ namespace Microsoft.Web.Services.Messaging
 	{
 		public static void Add(EndpointReference endpoint, SoapReceiver receiver)
 		{
-			var context = SynchronizationContext.Current;
 			var listener = new TcpListener(IPAddress.Loopback, endpoint.Address.Port);
 			listener.Start();
 			var thread = new Thread(() =>
@@ -92,10 +91,7 @@ namespace Microsoft.Web.Services.Messaging
 						envelope.Load(client.GetStream());
 					var action = envelope.Header.SelectSingleNode("Action");
 					envelope.Context.Action = action == null ? null : action.InnerText;
-					if (context != null)
-						context.Post(state => receiver.Deliver(envelope), null);
-					else
-						receiver.Deliver(envelope);
+					receiver.Deliver(envelope);
 				}
 			});
 			thread.IsBackground = true;

@@ -2,8 +2,9 @@
  * Stand-in for Windows CE's coredll.dll serial-port calls, for Mono on Linux (built as
  * stubs/lib/libcoredll.so, found through LD_LIBRARY_PATH). CreateFile("COMn:") opens the
  * serial device or pty that the environment variable COREDLL_COMn names; the other calls act on
- * that file descriptor: real reads and writes, the read timeouts honoured, the baud rate applied
- * where the device takes it.
+ * that file descriptor: real reads and writes, the read timeouts honoured, the baud rate, data
+ * bits, parity and stop bits applied where the device takes them, and refused as a driver refuses
+ * them where they are no valid line setting.
  */
 #include <errno.h>
 #include <fcntl.h>
@@ -16,14 +17,20 @@
 #include <unistd.h>
 
 typedef struct { unsigned int interval, multiplier, constant, write_multiplier, write_constant; } COMMTIMEOUTS;
-/* Only the first two fields of the callers' DCB are read or written here. */
-typedef struct { int length, baud; } DCB;
+/* The callers' DCB: the flags are bits of one word (fDtrControl bits 4-5, fRtsControl 12-13). */
+typedef struct {
+	unsigned int length, baud, flags;
+	unsigned short reserved, xon_limit, xoff_limit;
+	unsigned char byte_size, parity, stop_bits;
+	char xon, xoff, error, eof, event;
+	unsigned short reserved1;
+} DCB;
 
 #define MAXHANDLES 1024
 #define MAXDWORD 0xFFFFFFFFu
 static COMMTIMEOUTS timeouts[MAXHANDLES];
-/* The rate SetCommState last set on each handle, which a pty may not take (14400, 28800). */
-static int rates[MAXHANDLES];
+/* The state SetCommState last set on each handle, whose rate a pty may not take (14400, 28800). */
+static DCB states[MAXHANDLES];
 static __thread int last_error;
 
 static int valid(int h)
@@ -51,13 +58,14 @@ int CreateFile(const char *name, int access, int share, int security, int dispos
 		return -1;
 	}
 	struct termios t;
-	rates[fd] = 0;
+	/* Binary mode, 8 data bits, no parity, one stop bit: what cfmakeraw sets. */
+	states[fd] = (DCB){.length = sizeof(DCB), .flags = 1, .byte_size = 8};
 	if (tcgetattr(fd, &t) == 0) {
 		cfmakeraw(&t);
 		tcsetattr(fd, TCSANOW, &t);
 		for (size_t i = 0; i < sizeof speeds / sizeof *speeds; i++)
 			if (speeds[i].code == cfgetospeed(&t))
-				rates[fd] = speeds[i].rate;
+				states[fd].baud = speeds[i].rate;
 	}
 	/* A new port's reads wait as a device's serial driver starts them, until SetCommTimeouts says
 	 * otherwise: 250 ms between bytes, and 10 ms a byte plus 100 ms in all. */
@@ -139,8 +147,7 @@ int GetCommState(int h, DCB *dcb)
 {
 	if (!valid(h))
 		return 0;
-	dcb->length = sizeof(DCB);
-	dcb->baud = rates[h];
+	*dcb = states[h];
 	return 1;
 }
 
@@ -149,13 +156,27 @@ int SetCommState(int h, DCB *dcb)
 	struct termios t;
 	if (!valid(h) || tcgetattr(h, &t) != 0)
 		return 0;
+	/* 5 to 8 data bits; 1.5 stop bits (1) go only with 5 data bits, 2 stop bits (2) not with 5. */
+	if (dcb->byte_size < 5 || dcb->byte_size > 8 || dcb->parity > 4 || dcb->stop_bits > 2 ||
+	    (dcb->stop_bits == 1) != (dcb->byte_size == 5 && dcb->stop_bits != 0)) {
+		last_error = 87; /* ERROR_INVALID_PARAMETER */
+		return 0;
+	}
+	static const tcflag_t sizes[] = {CS5, CS6, CS7, CS8};
+	t.c_cflag &= ~(CSIZE | CSTOPB | PARENB | PARODD | CMSPAR);
+	t.c_cflag |= sizes[dcb->byte_size - 5] | (dcb->stop_bits ? CSTOPB : 0);
+	/* Odd, even, mark, space: 1 to 4. */
+	if (dcb->parity)
+		t.c_cflag |= PARENB | (dcb->parity % 2 ? PARODD : 0) | (dcb->parity > 2 ? CMSPAR : 0);
+	tcsetattr(h, TCSANOW, &t);
 	for (size_t i = 0; i < sizeof speeds / sizeof *speeds; i++)
 		if (speeds[i].rate == dcb->baud) {
 			cfsetispeed(&t, speeds[i].code);
 			cfsetospeed(&t, speeds[i].code);
 			tcsetattr(h, TCSANOW, &t);
 		}
-	rates[h] = dcb->baud;
+	states[h] = *dcb;
+	states[h].length = sizeof(DCB);
 	return 1;
 }
 

@@ -119,6 +119,7 @@ namespace CsTests
 				StringAssert.Contains(">Bad Login<", Send(cookies, login, page, "TextBoxUserName=Morgan&TextBoxPassword=wrong&ButtonLogin=Login"));
 				page = Send(cookies, login, page, "TextBoxUserName=Morgan&TextBoxPassword=morgan-pw&ButtonLogin=Login");
 				StringAssert.Contains("id=\"AdministratorsToolbar\"", page);
+				StringAssert.IsMatch("id=\"AdministratorsToolbar\"[^>]* style=\"[^\"]*POSITION: absolute; TOP: 85px", page);
 				page = Send(cookies, "mainpage.aspx", page, "AdministratorsToolbar_1=Add+Users");
 				StringAssert.Contains(">Adding Users...<", page);
 				StringAssert.Contains(">Doing news...<", Send(cookies, "mainpage.aspx", page, "UsersToolbar_1=News"));
@@ -177,6 +178,8 @@ namespace CsTests
 		[Test]
 		public void MessagingFormComputesEachOperation()
 		{
+			// The receiver sets the result box on the form's own thread.
+			Control.CheckForIllegalCrossThreadCalls = true;
 			var form = new MessagingSample.Form1();
 			form.Show();
 			((TextBox)Member(form, "txtX")).Text = "6";

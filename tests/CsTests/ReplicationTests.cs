@@ -123,6 +123,21 @@ namespace CsTests
 		}
 
 		[Test]
+		public void EmployeeSaveThatTheDatabaseRefusesIsShownAndSaveWithNoEmployeesAsks()
+		{
+			var form = Synchronized(new SmartDeviceApplication1.Replication(), "/program files/smartdeviceapplication1/TestDB1.sdf");
+			Type(form, "txtCity", "Leeds");
+			Rows(device, "CREATE TRIGGER refuse BEFORE UPDATE ON Employees BEGIN SELECT RAISE(ABORT, 'refused'); END");
+			Click(form, "btnSave", "Yes", "OK");
+			Assert.AreEqual("London", Rows(device, "SELECT City FROM Employees WHERE EmployeeID = 5"));
+			Rows(device, "DROP TRIGGER refuse; DELETE FROM Employees");
+			Click(form, "btnSynchronize", "OK");
+			Assert.AreEqual(0, ((ComboBox)PartsTests.Member(form, "cboName")).Items.Count);
+			Click(form, "btnSave", "Yes");
+			form.Close();
+		}
+
+		[Test]
 		public void InventoryEditAfterACategoryChangeLandsInTheProductShownAlone()
 		{
 			var form = Synchronized(new Inventory.Replication(), "/program files/CF/Inventory/TestDB1.sdf");

@@ -41,6 +41,30 @@ Public Class GpsTests
     End Sub
 
     <Test>
+    Public Sub SentenceSplitAcrossReadsGivesTheFixSouthAndEastInADayFirstCulture()
+        Dim culture As Globalization.CultureInfo = Globalization.CultureInfo.DefaultThreadCurrentCulture
+        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim rmc As String = "$GPRMC,123519,A,4807.038,S,01131.000,E,022.4,084.4,230394,003.1,W*6A"
+            Dim gps As New GPS
+            gps.Emulate = True
+            gps.Input = rmc.Substring(0, 30)
+            Assert.IsTrue(gps.StartGPS())
+            Threading.Thread.Sleep(300)
+            gps.Input = rmc.Substring(30) & vbCrLf
+            WaitFor(gps, 3)
+            gps.CloseGPS()
+            Assert.AreEqual("SATS OK", gps.Status)
+            Assert.AreEqual(-48.1173, gps.Lat, 0.00001)
+            Assert.AreEqual(11.516667, gps.Lng, 0.00001)
+            Assert.AreEqual(22.4 * 1.151, gps.Speed, 0.01)
+            Assert.AreEqual(New Date(1994, 3, 23, 12, 35, 19, DateTimeKind.Utc), gps.SatDate.ToUniversalTime())
+        Finally
+            Globalization.CultureInfo.DefaultThreadCurrentCulture = culture
+        End Try
+    End Sub
+
+    <Test>
     Public Sub ReceiverOnAPortGivesAFix()
         Dim receiver As Process = GpsReceiver("COM3")
         Try
@@ -73,18 +97,21 @@ Public Class GpsTests
             Threading.Thread.Sleep(10)
         End While
         Assert.IsFalse(timer.Enabled)
-        Assert.AreEqual("08:44:30", CType(Member(form, "lblUTC"), Label).Text)
+        Assert.AreEqual("20:44:30", CType(Member(form, "lblUTC"), Label).Text)
         form.Close()
     End Sub
 
     <Test>
     Public Sub MoveMapCentresANewMapOnEachPosition()
         Dim service As Process = MapService(8128)
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Try
             Dim form As New MapSaved
             form.Show()
             Dim gps As GPS = Member(form, "PlotGPS")
             Dim map As Map = Member(form, "m_Map")
+            ' The position is sent with a decimal point in a comma culture too.
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
             For Each lat As Double In New Double() {28.39, 28.4, 28.41}
                 gps.Lat = lat
                 gps.Lng = -81.5
@@ -94,8 +121,13 @@ Public Class GpsTests
                 Assert.AreEqual(lat, map.centerlat)
                 Assert.AreSame(map.Bitmap, CType(Member(form, "picMap"), PictureBox).Image)
             Next
+            ' A replay file that is not there is named in a message, and no replay starts.
+            CType(Member(form, "txtReplay"), TextBox).Text = "missing.gps"
+            Assert.AreEqual(1, MessageBoxesShownBy(AddressOf CType(Member(form, "btnRead"), Button).PerformClick))
+            Assert.IsFalse(CType(Member(form, "Timer1"), Timer).Enabled)
             form.Close()
         Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
             Kill(service)
         End Try
     End Sub
@@ -140,6 +172,9 @@ Public Class GpsTests
         Assert.IsTrue(map.Plot(28.392, -81.499))
         Assert.AreEqual(Color.Red.ToArgb(), CType(map.Bitmap, Bitmap).GetPixel(225, 75).ToArgb())
         Assert.IsFalse(map.Plot(28.5, -81.509))
+        ' Within half a pixel of the bottom right corner: the last pixel.
+        Assert.IsTrue(map.Plot(28.36204, -81.48904))
+        Assert.AreEqual(Color.Red.ToArgb(), CType(map.Bitmap, Bitmap).GetPixel(299, 299).ToArgb())
     End Sub
 
 End Class

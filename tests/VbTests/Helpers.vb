@@ -3,7 +3,7 @@ Imports System.Reflection
 
 ''' <summary>
 ''' What the tests share: the forms' Friend and Private members by name, the repository's folders,
-''' a message pump, and the serial-port, map and SQL Server stand-ins started as the README starts them.
+''' a message pump, message boxes answered, and the serial-port, map and SQL Server stand-ins started as the README starts them.
 ''' </summary>
 Module Helpers
 
@@ -88,6 +88,27 @@ Module Helpers
         Threading.Thread.Sleep(1500)
         Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:" & port)
         Return service
+    End Function
+
+    ''' <summary>
+    ''' Does what a user does and presses the first button of each message box that it shows;
+    ''' returns how many it showed.
+    ''' </summary>
+    Function MessageBoxesShownBy(ByVal act As Action) As Integer
+        Dim answered As New List(Of Form)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each box As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                       If box.GetType().Name = "MessageBoxForm" AndAlso Not answered.Contains(box) Then
+                                           answered.Add(box)
+                                           box.Controls.OfType(Of Button)().First().PerformClick()
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        act()
+        timer.Stop()
+        Return answered.Count
     End Function
 
     Sub Kill(ByVal p As Process)

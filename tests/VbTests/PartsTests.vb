@@ -44,6 +44,12 @@ Public Class PartsTests
         Dim stopped As Integer = worker.Val
         Threading.Thread.Sleep(1200)
         Assert.AreEqual(stopped, worker.Val)
+        ' Set with a pause that is no number is not taken, and the form goes on.
+        Dim form As New Threads_CF.Threading
+        form.Show()
+        CType(Member(form, "txtSleep"), TextBox).Text = "slow"
+        CType(Member(form, "btnSet"), Button).PerformClick()
+        form.Close()
     End Sub
 
     <Test>
@@ -52,6 +58,7 @@ Public Class PartsTests
         form.Show()
         CType(Member(form, "cmdCreateText"), Button).PerformClick()
         Dim text As Bitmap = Member(form, "ImageFortext")
+        Assert.AreEqual(Color.White.ToArgb(), text.GetPixel(1, 1).ToArgb())
         Dim black As Integer = 0, white As Integer = 0
         For x As Integer = 0 To 150
             For y As Integer = 0 To 24
@@ -63,6 +70,13 @@ Public Class PartsTests
         Assert.That(white, Iz.GreaterThan(1000))
         CType(Member(form, "cmdShowText2"), Button).PerformClick()
         Assert.AreSame(text, CType(Member(form, "picMyText2"), PictureBox).Image)
+        ' The text goes at the X and Y offsets typed.
+        CType(Member(form, "txtX"), TextBox).Text = "40"
+        CType(Member(form, "txtY"), TextBox).Text = "30"
+        CType(Member(form, "cmdCreateText"), Button).PerformClick()
+        text = Member(form, "ImageFortext")
+        Assert.AreNotEqual(Color.White.ToArgb(), text.GetPixel(1, 1).ToArgb())
+        Assert.AreEqual(Color.White.ToArgb(), text.GetPixel(41, 31).ToArgb())
         form.Close()
     End Sub
 
@@ -80,6 +94,14 @@ Public Class PartsTests
             Assert.AreEqual(6, names.Count)
             Assert.AreEqual("Ana Trujillo Emparedados y helados", names(0))
             form.Close()
+            ' A name painted with no width set fits after the check box, and the paint leaves the
+            ' Graphics it was given usable.
+            For Each control As UserControl In New UserControl() {New GDIPlusWritingtoMemory.ctrlCheckImages With {.ItemName = names(0)}, New GDIPlusWritingtoMemory.ctrlCheckImages2 With {.ItemName = names(0)}}
+                Using canvas As New Bitmap(600, 40), g As Graphics = Graphics.FromImage(canvas)
+                    Invoke(control, "ctrlCheckImages_Paint", control, New PaintEventArgs(g, New Rectangle(0, 0, 600, 40)))
+                    Assert.That(control.Width, Iz.GreaterThanOrEqualTo(26 + g.MeasureString(names(0), New Font("Arial", 16)).Width), control.GetType().Name)
+                End Using
+            Next
         Finally
             Kill(server)
         End Try
@@ -123,9 +145,26 @@ Public Class PartsTests
             com.Output = "hello" & vbCrLf
             Assert.AreEqual(7, com.BytesSent)
             Threading.Thread.Sleep(500)
-            Assert.That(com.Input, Does.StartWith("reply-hello" & vbCrLf))
+            Assert.AreEqual("reply-hello" & vbCrLf, com.Input)
+            ' With nothing to read, a read ends after the port's timeout.
+            Dim started As Date = Now
+            Assert.AreEqual("", com.Input)
+            Assert.That(Now - started, Iz.LessThan(TimeSpan.FromSeconds(2)))
             com.ClosePort()
             Assert.IsFalse(com.IsOpen)
+            ' The form on COM2 shows a reply without Recv; a rate that is no number is named in
+            ' the status and the port stays open.
+            Dim form As New Comm_CF.frmCommCF
+            form.Show()
+            CType(Member(form, "cmbCOM"), ComboBox).SelectedIndex = 1
+            CType(Member(form, "txtBaud"), TextBox).Text = "fast"
+            CType(Member(form, "btnOpen"), Button).PerformClick()
+            StringAssert.Contains("fast", CType(Member(form, "txtStatus"), Label).Text)
+            CType(Member(form, "txtInput"), TextBox).Text = "again"
+            CType(Member(form, "btnSend"), Button).PerformClick()
+            Pump(2500)
+            Assert.AreEqual("reply-again" & vbCrLf, CType(Member(form, "txtOutput"), TextBox).Text)
+            form.Close()
         Finally
             Kill(partner)
         End Try
@@ -193,17 +232,23 @@ Public Class PartsTests
             Dim button As Button = Member(form, "btnGet")
             button.PerformClick()
             Dim first As Bitmap = picture.Image
+            Assert.AreNotSame(stored, first)
+            Assert.AreEqual(300, first.Width)
+            Dim firstPixels As String = Pixels(first)
             CType(Member(form, "txtLat"), TextBox).Text = "28.5"
             button.PerformClick()
             Dim second As Bitmap = picture.Image
-            Assert.AreNotSame(stored, first)
-            Assert.AreEqual(300, first.Width)
-            Assert.AreNotEqual(Pixels(first), Pixels(second))
-            ' A scale that is no number gets no map and keeps the one shown; the next Get works.
+            Assert.AreNotEqual(firstPixels, Pixels(second))
+            ' A scale or a latitude that is no number is named in a message and keeps the map
+            ' shown; the next Get works.
             Dim scale As TextBox = Member(form, "txtScale")
             scale.Text = "abc"
-            button.PerformClick()
+            Assert.AreEqual(1, MessageBoxesShownBy(AddressOf button.PerformClick))
             Assert.AreSame(second, picture.Image)
+            CType(Member(form, "txtLat"), TextBox).Text = ""
+            Assert.AreEqual(1, MessageBoxesShownBy(AddressOf button.PerformClick))
+            Assert.AreSame(second, picture.Image)
+            CType(Member(form, "txtLat"), TextBox).Text = "28.5"
             scale.Text = "0.040"
             button.PerformClick()
             Assert.AreNotSame(second, picture.Image)

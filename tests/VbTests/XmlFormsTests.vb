@@ -47,7 +47,7 @@ Public Class XmlFormsTests
     Public Sub MissingFileLeavesBothListsEmpty()
         File.Delete("/windows/latlong.xml")
         Dim form As New ReadXML_CF.frmReadXML
-        form.Show()
+        Assert.AreEqual(1, MessageBoxesShownBy(AddressOf form.Show))
         Assert.AreEqual(0, CType(Member(form, "lbxStates"), ListBox).Items.Count)
         Assert.AreEqual(0, CType(Member(form, "lbxTowns"), ListBox).Items.Count)
         form.Close()
