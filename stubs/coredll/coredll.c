@@ -158,7 +158,7 @@ int SetCommState(int h, DCB *dcb)
 		return 0;
 	/* 5 to 8 data bits; 1.5 stop bits (1) go only with 5 data bits, 2 stop bits (2) not with 5. */
 	if (dcb->byte_size < 5 || dcb->byte_size > 8 || dcb->parity > 4 || dcb->stop_bits > 2 ||
-	    (dcb->stop_bits == 1) != (dcb->byte_size == 5 && dcb->stop_bits != 0)) {
+	    (dcb->stop_bits == 1 && dcb->byte_size != 5) || (dcb->stop_bits == 2 && dcb->byte_size == 5)) {
 		last_error = 87; /* ERROR_INVALID_PARAMETER */
 		return 0;
 	}
@@ -168,13 +168,12 @@ int SetCommState(int h, DCB *dcb)
 	/* Odd, even, mark, space: 1 to 4. */
 	if (dcb->parity)
 		t.c_cflag |= PARENB | (dcb->parity % 2 ? PARODD : 0) | (dcb->parity > 2 ? CMSPAR : 0);
-	tcsetattr(h, TCSANOW, &t);
 	for (size_t i = 0; i < sizeof speeds / sizeof *speeds; i++)
 		if (speeds[i].rate == dcb->baud) {
 			cfsetispeed(&t, speeds[i].code);
 			cfsetospeed(&t, speeds[i].code);
-			tcsetattr(h, TCSANOW, &t);
 		}
+	tcsetattr(h, TCSANOW, &t);
 	states[h] = *dcb;
 	states[h].length = sizeof(DCB);
 	return 1;
