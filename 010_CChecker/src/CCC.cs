@@ -11,9 +11,7 @@ namespace CChecker
 		public static int nVal;
 		public static int Test (int first, int second)
 		{
-			int firstValue;
-			firstValue = first;
-			Module.printf ("param1 value %d:\r\n", firstValue);
+			Module.printf ("param1 value %d:\r\n", first);
 			Module.printf ("param2 value %d:\r\n", second);
 			// Test always returns 0, whatever its arguments.
 			int result = 0;
