@@ -4,7 +4,6 @@
 namespace MessagingSample {
     using Microsoft.Web.Services;
     using Microsoft.Web.Services.Messaging;
-    using System.Xml;
 
     public class MathResponseReceiver : SoapReceiver {
         /// <summary>
@@ -12,7 +11,8 @@ namespace MessagingSample {
         /// box is set on the form's own thread.
         /// </summary>
         public Form1 SenderForm;
-        protected override void Receive(SoapEnvelope e) {string text = ((XmlNode)e).SelectSingleNode("//result").InnerText;
+        protected override void Receive(SoapEnvelope e) {
+            string text = e.SelectSingleNode("//result").InnerText;
             SenderForm.Invoke((System.Windows.Forms.MethodInvoker)delegate { SenderForm.ResultBox.Text = text; });
         }
     }
