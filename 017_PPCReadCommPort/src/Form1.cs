@@ -240,18 +240,15 @@ namespace PPCReadCommPort
                     // nBytesRead, and the zero last argument makes the read synchronous.
                     result = ReadFile(handleSerialPort, Buffer, nNumberOfBytesToRead,
                         ref nBytesRead, new System.IntPtr(0));
-                    unchecked
-                    {
-                        // The byte count is clamped to the range 0 to 40, so decoding stays inside
-                        // the buffer. For example, 12 bytes read shows 12 characters, and 0 bytes
-                        // read shows empty text.
-                        if (result < 1)
-                            label1.Text = "Error: Unable to read from " + port + " " + System.Convert.ToString(result);
-                        else
-                            label1.Text =
-                                System.Text.Encoding.GetEncoding("ASCII").GetString(Buffer, 0,
-                                     Math.Max(0, Math.Min(nBytesRead, nNumberOfBytesToRead)));
-                    }
+                    // The byte count is clamped to the range 0 to 40, so decoding stays inside
+                    // the buffer. For example, 12 bytes read shows 12 characters, and 0 bytes
+                    // read shows empty text.
+                    if (result < 1)
+                        label1.Text = "Error: Unable to read from " + port + " " + System.Convert.ToString(result);
+                    else
+                        label1.Text =
+                            System.Text.Encoding.GetEncoding("ASCII").GetString(Buffer, 0,
+                                 Math.Max(0, Math.Min(nBytesRead, nNumberOfBytesToRead)));
                     // Lets button clicks and the form closing run during the loop; without this,
                     // the UI freezes and bCycle can never be cleared.
                     System.Windows.Forms.Application.DoEvents();
