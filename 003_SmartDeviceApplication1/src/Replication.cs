@@ -307,7 +307,7 @@ namespace SmartDeviceApplication1
 			catch(SqlCeException err)
 			{
 				// NativeError adds the engine's numeric error code to the message.
-				MessageBox.Show("Message: " + err.Message.ToString() + "\nNative Error: " + err.NativeError.ToString(),
+				MessageBox.Show("Message: " + err.Message + "\nNative Error: " + err.NativeError.ToString(),
 					"Replication",MessageBoxButtons.OK,MessageBoxIcon.Warning,MessageBoxDefaultButton.Button1);
 			}			
 			catch(Exception err)
