@@ -267,7 +267,7 @@ Public Class GPSBoyCF
         Try
             Dim x As Integer, y As Integer
             Try
-                Dim bm As New Bitmap(pb.Width - 0, pb.Height - 0)
+                Dim bm As New Bitmap(pb.Width, pb.Height)
                 For x = 0 To bm.Width - 1
                     For y = 0 To bm.Height - 1
                         ' Row y counts upward from the bottom edge, hence Height - y - 1.
@@ -363,14 +363,14 @@ Public Class GPSBoyCF
    ''' be opened makes the StreamReader in Go throw, and Go's Catch stops the GPS.
    ''' </summary>
    Function GetEmulationFile() As String
-Stream: dlgOpenEmulate.InitialDirectory = AppPath
+      dlgOpenEmulate.InitialDirectory = AppPath
       dlgOpenEmulate.Filter = "GPS Files (*.gps)|*.gps|All Files (*.*)|*.*"
       dlgOpenEmulate.ShowDialog()
       Return dlgOpenEmulate.FileName
    End Function
 
    Function GetOutputFile() As String
-Stream: dlgSaveOutput.InitialDirectory = AppPath
+      dlgSaveOutput.InitialDirectory = AppPath
         dlgSaveOutput.Filter = "GPS Files (*.gps)|*.gps|All Files (*.*)|*.*"
       dlgSaveOutput.ShowDialog()
       Return dlgSaveOutput.FileName
