@@ -88,8 +88,8 @@ Public Class Compass
     Public Sub New()
         BmpFile = "compass.bmp"
     End Sub
-    Public Function CDeg(ByVal radians As Double) As Double
-        CDeg = (radians * System.Math.PI) / 180
+    Public Function CDeg(ByVal degrees As Double) As Double
+        CDeg = (degrees * System.Math.PI) / 180
     End Function
     Public Sub UpdateDir()
         Try

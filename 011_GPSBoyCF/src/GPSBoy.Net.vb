@@ -343,8 +343,8 @@ Public Class GPSBoyCF
    ''' Multiplies by pi/180, that is, it converts a degree value to radians for Math.Cos and
    ''' Math.Sin.
    ''' </summary>
-   Private Function CDeg(ByVal radians As Double) As Double
-      Return radians * Math.PI / 180
+   Private Function CDeg(ByVal degrees As Double) As Double
+      Return degrees * Math.PI / 180
    End Function
 
    Sub PlotLines(ByRef Pic As Control)
