@@ -58,7 +58,7 @@ Partial Public Class frmXMLRead
     End Property
 
 
-    Private Sub frmReadXML_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmXMLRead_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim i As String
         Dim s As String()

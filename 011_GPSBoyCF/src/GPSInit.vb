@@ -47,7 +47,7 @@ Public Class GPSInit
         Public Lat, Lng As Double
     End Class
 
-    Private Sub frmReadXML_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub GPSInit_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         FName = GPSBoyCF.AppPath + "latlong.xml"
         ' The whole file is loaded into xd, then the stream is closed in Finally, so later
         ' handlers use only xd. Any error is swallowed, so a missing or bad file shows no message.
