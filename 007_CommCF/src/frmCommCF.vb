@@ -79,6 +79,9 @@ Public Class frmCommCF
             ' ComCF MSCom mimic Mainform thru Ring Event.
             ' Use Timer polling to mimic Ring Event.
             Me.txtOutput.Text += com.Input
+            ' The DoEvents in Input can handle the close, and Application.Run then never returns
+            ' under Mono, so the program ends here once the form is gone.
+            If Me.IsDisposed Then End
         End If
 
     End Sub
